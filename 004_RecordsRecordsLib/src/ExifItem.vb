@@ -1,0 +1,11 @@
+''' <summary>
+''' Numerator and Denominator are filled only for rational types 5 and 10.
+''' </summary>
+Public Class ExifItem
+    Public Property TagName As String
+    Public Property TagNo As Integer
+    Public Property Type As Short
+    Public Property Value As Object()
+    Public Property Numerator As Object()
+    Public Property Denominator As Object()
+End Class
