@@ -8,4 +8,11 @@ Public Class ExifItem
     Public Property Value As Object()
     Public Property Numerator As Object()
     Public Property Denominator As Object()
+
+    ''' <summary>
+    ''' TIFF/Exif のフィールド型の番号.
+    ''' </summary>
+    Public Enum ExifType As Short
+        ETString = 2
+    End Enum
 End Class

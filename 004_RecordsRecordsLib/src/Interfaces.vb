@@ -18,6 +18,19 @@ Public Class PluginUtils
         Custom = 1000
         Custom2 = 1001
         Custom3 = 1002
+        Header = Menu
+        Explorer = StrongPanel
+        ExplorerButtonsAll = StrongPanel2
+        DVR_BAR3 = StrongPanel
+        DVR_BAR3_DARK = StrongPanel2
+        DVR_MESH2 = Custom
+        MinimumScrollbar = Custom3
+        ItemSelectActive = SelectedItem1
+        ItemSelectInActive = SelectedItem2
+        UnSelectedBottom = ListViewHeader1
+        SelectedBottom = ListViewHeader2
+        NextSelectedBottom = ListViewHeader3
+        PushSelectedBottom = ListViewHeader4
     End Enum
 
     ''' <summary>
@@ -30,6 +43,14 @@ Public Class PluginUtils
         Right = 4
         Bottom = 8
         Full = 15
+        All = Full
+        SingleOutLine = Full
+        LeftRight = Left Or Right
+        LeftRightBottom = Left Or Right Or Bottom
+        LeftTopBottom = Left Or Top Or Bottom
+        ToolBarBottom = Bottom
+        MouseOver = 16
+        MouseDown = 32
     End Enum
 
 

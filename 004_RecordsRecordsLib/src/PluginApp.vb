@@ -17,6 +17,20 @@ Public Class PluginApp
         XPStyle
         VistaStyle
         VistaStyle2
+        XP = XPStyle
+        Standard = XPStyle
+        ClassicXP = XPStyle
+        Compact = XPStyle
+        Flat = XPStyle
+        Old = Classic
+        Vista = VistaStyle
+        VistaGlass = VistaStyle
+        LunaBlue = VistaStyle
+        Vista2 = VistaStyle2
+        VistaNonGlass = VistaStyle2
+        VistaDark = VistaStyle2
+        VistaClass = VistaStyle2
+        Metalic = VistaStyle2
     End Enum
 
     ' Delegaten

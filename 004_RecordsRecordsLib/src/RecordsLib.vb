@@ -996,6 +996,32 @@ Partial Public Class FileItem
 
     End Sub
 
+    ''' <summary>
+    ''' FindFirstFile の結果から設定します. Length -1 はフォルダです.
+    ''' </summary>
+    Private Sub SetInfo(ByVal parentpath As String, ByVal data As APIIO.WIN32_FIND_DATA)
+        _IsArchive = (data.dwFileAttributes And FileAttributes.Archive) > 0
+        _IsReadonly = (data.dwFileAttributes And FileAttributes.ReadOnly) > 0
+        _IsHidden = (data.dwFileAttributes And FileAttributes.Hidden) > 0
+        _IsSystem = (data.dwFileAttributes And FileAttributes.System) > 0
+        _IsReparsePoint = (data.dwFileAttributes And FileAttributes.ReparsePoint) > 0
+        _IsDirectory = (data.dwFileAttributes And FileAttributes.Directory) > 0
+        If _IsDirectory Then
+            _Length = -1
+        Else
+            _Length = (CLng(data.nFileSizeHigh) << 32) Or data.nFileSizeLow
+        End If
+        _FullName = PluginApp.VFS.Combine(parentpath, data.cFileName)
+        FileName = data.cFileName
+        _AccessTime = FromFileTime(data.ftLastAccessTime)
+        _CreateTime = FromFileTime(data.ftCreationTime)
+        _LastWriteTime = FromFileTime(data.ftLastWriteTime)
+    End Sub
+
+    Private Shared Function FromFileTime(ByVal time As APIIO.FILETIME) As Date
+        Return Date.FromFileTime((CLng(time.dwHighDateTime) << 32) Or time.dwLowDateTime)
+    End Function
+
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim file As New FileItem
         file.FullName = Me._FullName
@@ -1118,7 +1144,7 @@ Public Class PathValidator
     Public ReadOnly Property Drive() As String
         Get
             If IsLocal Then
-                Return Me.Item(0).Substring(0, 2)
+                Return Me.Item(0).Substring(0, Math.Min(2, Me.Item(0).Length))
             Else
                 Return ""
             End If
@@ -1134,11 +1160,11 @@ Public Class PathValidator
         End Get
     End Property
     ''' <summary>
-    ''' True when the second character is a colon, as in "C:\x".
+    ''' True when the second character is a colon, as in "C:\x", or for a path from the root "/".
     ''' </summary>
     Public ReadOnly Property IsLocal() As Boolean
         Get
-            If _FullName.IndexOf(":") = 1 Then
+            If _FullName.IndexOf(":") = 1 Or (_FullName.StartsWith("/") And Not IsNetwork) Then
                 Return True
             Else
                 Return False
@@ -1225,6 +1251,9 @@ Public Class PathValidator
                 Me.Add(path)
                 path = ""
             End If
+        ElseIf path.StartsWith("/") Then
+            Me.Add("/")
+            path = path.Substring(1)
         End If
         ' The separator string holds one character, so it is converted for Split.
         ary = path.Split(CType(_Separator, Char))
@@ -1261,7 +1290,7 @@ Public Class PathValidator
         Else
             For i = startindex To startindex + length - 1
                 If i >= Count Then Exit For
-                If sb.Length > 0 Then
+                If i > startindex Then
                     sb.Append(_Separator)
                 End If
                 sb.Append(Common.ChompSep(Me.Item(i)))
