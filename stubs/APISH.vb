@@ -27,6 +27,16 @@ Public Structure SHFILEINFO
 End Structure
 
 Public Class APISH
+    Private Const E_NOTIMPL As Integer = &H80004001
+
+    ''' <summary>
+    ''' There is no Explorer shell here, so no desktop folder is handed out.
+    ''' </summary>
+    Public Shared Function SHGetDesktopFolder(ByRef ppshf As IShellFolder) As Integer
+        ppshf = Nothing
+        Return E_NOTIMPL
+    End Function
+
     Public Shared Function SHGetFileInfo(ByVal pszPath As String, ByVal dwFileAttributes As UInteger, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As SHGFI) As IntPtr
         Dim large As Boolean = (uFlags And SHGFI.SHGFI_SMALLICON) = 0
         If (uFlags And SHGFI.SHGFI_SYSICONINDEX) <> 0 Then

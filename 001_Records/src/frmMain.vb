@@ -345,9 +345,9 @@ Partial Public Class frmMain
         Dim ctrl As PluginControl = CType(sender, PluginControl)
         ctrl.Dock = DockStyle.Fill
         AddHandler ctrl.TitleChange, AddressOf PluginEvent_TitleChange
-        tabMain.TabPages.Add(p)
         p.Text = ctrl.Title
         p.Controls.Add(ctrl)
+        tabMain.TabPages.Add(p)
         tabMain.SelectedTab = p
         ctrl.Focus()
         PluginApp.Controls.Add(ctrl)

@@ -449,19 +449,19 @@ Public Partial Class Filer
 		filRight.DisableClick = True
 
 		' ChangeDirectory acts on _Current, so _Current is set before each call. The right pane is
-		' done first so the left ends as current. A saved path that fails falls back to C:\.
+		' done first so the left ends as current. A saved path that fails falls back to the root.
 		Try
 			_Current = filRight
-			MyScript.ChangeDirectory(PluginApp.Session.GetString("Filer", "RightPath", "C:\"))
+			MyScript.ChangeDirectory(PluginApp.Session.GetString("Filer", "RightPath", MyVFS.GetPathRoot(MyVFS.CurrentDirectory)))
 		Catch ex As Exception
-			MyScript.ChangeDirectory("C:\")
+			MyScript.ChangeDirectory(MyVFS.GetPathRoot(MyVFS.CurrentDirectory))
 		End Try
 
 		Try
 			_Current = filLeft
-			MyScript.ChangeDirectory(PluginApp.Session.GetString("Filer", "LeftPath", "C:\"))
+			MyScript.ChangeDirectory(PluginApp.Session.GetString("Filer", "LeftPath", MyVFS.GetPathRoot(MyVFS.CurrentDirectory)))
 		Catch ex As Exception
-			MyScript.ChangeDirectory("C:\")
+			MyScript.ChangeDirectory(MyVFS.GetPathRoot(MyVFS.CurrentDirectory))
 		End Try
 
 		If filLeft.Focused = False And filRight.Focused = False Then filLeft.Focus()

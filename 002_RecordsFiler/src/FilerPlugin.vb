@@ -13,10 +13,10 @@ Public Class FilerPlugin
             MyConfig = Me.Config
             MyThreads = New FilerThreadCollection
             MyPathHistory = New HistoryItemCollection
-            ' This is the host's VFS object, not a copy made here. The start directory C:\ is set
-            ' on that shared object.
+            ' This is the host's VFS object, not a copy made here. The start directory, the root of
+            ' the current drive, is set on that shared object.
             MyVFS = PluginApp.VFS
-            MyVFS.ChangeDirectory("C:\")
+            MyVFS.ChangeDirectory(MyVFS.GetPathRoot(MyVFS.CurrentDirectory))
             MyLoadLog = New StringBuilder
             MyIconLoaderLock = New Object
             ' Starts as Nothing so the first LoadConfig finds no earlier cache to release.

@@ -1771,7 +1771,7 @@ Public Class FilerScript
       End If
     End With
 
-    Process.Start(info)
+    System.Diagnostics.Process.Start(info)
   End Sub
 
   ''' <summary>

@@ -91,7 +91,7 @@ Public Class IconLoader
             Do
 
                 ' Polls every 10 ms; a stopped loader keeps waking but does no work.
-                Thread.Sleep(10)
+                System.Threading.Thread.Sleep(10)
                 If _Stop Then Continue Do
 
                 If _Items.Count > 0 Then
@@ -168,7 +168,7 @@ Public Class IconLoader
 
         Catch ex As ThreadAbortException
             'スレッド強制終了
-            Thread.ResetAbort()
+            System.Threading.Thread.ResetAbort()
         Catch ex As Exception
             ' Any other error ends the worker for good. _Thread stays set, so Start will not
             ' launch a new one.

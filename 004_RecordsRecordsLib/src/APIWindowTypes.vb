@@ -23,3 +23,29 @@ Public Enum MF As UInteger
     MF_BYCOMMAND = &H0
     MF_BYPOSITION = &H400
 End Enum
+
+<Flags()> _
+Public Enum MIIM As Integer
+    ID = &H2
+    FTYPE = &H100
+    [STRING] = &H40
+End Enum
+
+<Flags()> _
+Public Enum MFT As Integer
+    [STRING] = &H0
+    SEPARATOR = &H800
+    MFT_SEPARATOR = SEPARATOR
+End Enum
+
+Public Enum MFS As Integer
+    UNCHECKED = &H0
+    [DEFAULT] = &H1000
+End Enum
+
+<Flags()> _
+Public Enum TPM As UInteger
+    TPM_LEFTALIGN = &H0
+    TPM_RIGHTBUTTON = &H2
+    TPM_RETURNCMD = &H100
+End Enum

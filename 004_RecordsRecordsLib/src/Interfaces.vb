@@ -203,7 +203,7 @@ Public Class PluginUtils
         End If
     End Sub
 
-    Public Function GetIcon(ByVal path As String, ByVal large As Boolean) As System.Drawing.Bitmap
+    Public Function GetIcon(ByVal path As String, Optional ByVal large As Boolean = False) As System.Drawing.Bitmap
         Return PluginApp.Form.GetIcon(path, large)
     End Function
 

@@ -352,7 +352,7 @@ Public Class VirtualFileSystem
     ''' <param name="path">フルパス</param>
     ''' <returns>パス</returns>
     ''' <remarks>
-    ''' 見つからない場合はC:\を返します。
+    ''' 見つからない場合はカレントのルートを返します。
     ''' パフォーマンス向上のため、カレントフォルダに近いものは対象にしない様にしても良いです。
     ''' </remarks>
     Public Function FindLiveDirectory(ByVal path As String) As String
@@ -370,7 +370,7 @@ Public Class VirtualFileSystem
                 End Try
             End If
         Next
-        Return "C:\"
+        Return GetPathRoot(_CurrentDirectory)
     End Function
 
     Public Function GetVirtualDirectory(ByVal path As String) As VirtualDirectory
