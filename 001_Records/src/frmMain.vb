@@ -171,13 +171,6 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    ''' <summary>
-    ''' メインフォームが閉じる
-    ''' </summary>
-    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        ' Saves the window position and ends the application after the form has really closed.
-        CloseForm()
-    End Sub
 
     ''' <summary>
     ''' メインフォームが閉じる
@@ -198,6 +191,9 @@ Partial Public Class frmMain
             ' 終了を通知する
             pc.RaiseClose()
         Next
+        ' Saves the window position and ends the application once nothing vetoes the close.
+        ' Application.Exit under Mono raises no FormClosed for this modal form.
+        CloseForm()
     End Sub
 
 

@@ -1,7 +1,7 @@
 Public Class KeyBindCommand
     Public Sub New(ByVal filename As String, ByVal command As String)
         ' Upper-cased once here so KeyBind.Find can match it against an upper-cased file name.
-        FileName = filename.ToUpper
+        Me.FileName = filename.ToUpper
         Invoker = New ScriptInvoker(command)
     End Sub
 

@@ -172,12 +172,12 @@ Public Class PluginUtils
     End Function
 
     Public Function AddSep(ByVal directory As String) As String
-        ' Empty input stays empty instead of becoming a lone backslash.
+        ' Empty input stays empty instead of becoming a lone separator.
         If directory = "" Then Return ""
-        If directory.EndsWith("\") Then
+        If directory.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
             Return directory
         Else
-            Return directory & "\"
+            Return directory & System.IO.Path.DirectorySeparatorChar
         End If
     End Function
 
