@@ -66,6 +66,37 @@ Public NotInheritable Class App
         Run(Sub() s.ExecuteCommand(New ScriptInvoker(text)))
     End Sub
 
+    ''' <summary>
+    ''' Runs a command as Command does. Each modal window it opens is handed to answer on the
+    ''' program's thread, and answer must close it.
+    ''' </summary>
+    Public Shared Sub Command(ByVal text As String, ByVal answer As Action(Of System.Windows.Forms.Form))
+        Dim done As Boolean = False
+        Dim seen As New List(Of System.Windows.Forms.Form)
+        Dim watcher As New Thread(
+            Sub()
+                While Not done
+                    Try
+                        For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
+                            If f IsNot PluginApp.Form AndAlso f.Visible AndAlso f.Modal AndAlso Not seen.Contains(f) Then
+                                seen.Add(f)
+                                PluginApp.Form.BeginInvoke(answer, f)
+                            End If
+                        Next
+                    Catch ex As InvalidOperationException
+                    End Try
+                    Thread.Sleep(100)
+                End While
+            End Sub)
+        watcher.Start()
+        Try
+            Command(text)
+        Finally
+            done = True
+            watcher.Join()
+        End Try
+    End Sub
+
     ''' <summary>A new folder under the temporary folder.</summary>
     Public Shared Function MakeFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "RecordsTest" & Guid.NewGuid.ToString("N"))
