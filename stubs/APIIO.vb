@@ -111,7 +111,9 @@ Public Class APIIO
 
     ''' <summary>
     ''' Looks for lpFileName (any case) in lpPath, else in the program's folder, the current
-    ''' folder and the folders of PATH. Returns the length of the path put in lpBuffer, or 0.
+    ''' folder and the folders of PATH. Returns the length of the path put in lpBuffer, or 0. A DLL
+    ''' that RecordsRecordsLib.dll.config maps (dllmap) is loaded by Mono from the library it
+    ''' maps it to, so that library is looked for.
     ''' </summary>
     Public Shared Function SearchPath(ByVal lpPath As String, ByVal lpFileName As String, ByVal lpExtension As String, ByVal nBufferLength As Integer, ByVal lpBuffer As StringBuilder, ByRef lpFilePart As IntPtr) As UInteger
         Dim folders As New List(Of String)
@@ -124,6 +126,13 @@ Public Class APIIO
         End If
         Dim name As String = lpFileName
         If lpExtension IsNot Nothing AndAlso Path.GetExtension(name) = "" Then name &= lpExtension
+        If File.Exists(GetType(APIIO).Assembly.Location & ".config") Then
+            Dim config As New Xml.XmlDocument
+            config.Load(GetType(APIIO).Assembly.Location & ".config")
+            For Each map As Xml.XmlElement In config.SelectNodes("/configuration/dllmap")
+                If String.Compare(map.GetAttribute("dll").Replace("i:", ""), name, True) = 0 Then name = map.GetAttribute("target")
+            Next
+        End If
         For Each folder As String In folders
             If folder = "" OrElse Not Directory.Exists(folder) Then Continue For
             For Each file As String In Directory.GetFiles(folder)

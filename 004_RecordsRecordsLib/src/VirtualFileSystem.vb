@@ -740,7 +740,6 @@ Public Class VirtualFileSystem
         Dim arc As CommonArchive
         ' Probes run in the order LHA, ZIP, 7Z, CAB, RAR, TAR. The first DLL that accepts the file
         ' decides its type, and "" means it is not an archive.
-        path = path.ToUpper
 
         If Me.SupportedUNLHA Then
             arc = New UnLha
