@@ -46,12 +46,26 @@ Public NotInheritable Class ArchiveDLL
         Return False
     End Function
 
+    ''' <summary>The archive with its directory of entries; Nothing for a compressed tar or another file.</summary>
+    Private Shared Function Indexed(ByVal file As String) As IArchive
+        Try
+            Dim archive As IArchive = ArchiveFactory.Open(file)
+            If archive.Type <> ArchiveType.GZip Then Return archive
+            archive.Dispose()
+        Catch ex As Exception
+        End Try
+        Return Nothing
+    End Function
+
     ''' <summary>The type of the archive file, a gzip or bzip2 tar as Tar; Nothing if it is none.</summary>
     Private Shared Function Kind(ByVal file As String) As ArchiveType?
-        Try
-            Using archive As IArchive = ArchiveFactory.Open(file)
-                If archive.Type <> ArchiveType.GZip Then Return archive.Type
+        Dim archive As IArchive = Indexed(file)
+        If archive IsNot Nothing Then
+            Using archive
+                Return archive.Type
             End Using
+        End If
+        Try
             Using reader As IReader = ReaderFactory.Open(file)
                 Return reader.ArchiveType
             End Using
@@ -65,15 +79,14 @@ Public NotInheritable Class ArchiveDLL
     ''' read as a stream, the other archives through their directory.
     ''' </summary>
     Private Shared Iterator Function Read(ByVal file As String) As IEnumerable(Of KeyValuePair(Of IEntry, Action(Of String)))
-        Dim archive As IArchive = ArchiveFactory.Open(file)
-        If archive.Type <> ArchiveType.GZip Then
+        Dim archive As IArchive = Indexed(file)
+        If archive IsNot Nothing Then
             Using archive
                 For Each entry As IArchiveEntry In archive.Entries
                     Yield New KeyValuePair(Of IEntry, Action(Of String))(entry, Sub(folder) entry.WriteToDirectory(folder, Options))
                 Next
             End Using
         Else
-            archive.Dispose()
             Using reader As IReader = ReaderFactory.Open(file)
                 While reader.MoveToNextEntry()
                     Yield New KeyValuePair(Of IEntry, Action(Of String))(reader.Entry, Sub(folder) reader.WriteEntryToDirectory(folder, Options))

@@ -45,10 +45,10 @@ Public Class FilerPlugin
     ''' having created them first.
     ''' </summary>
     Private Sub FilerPlugin_LoadConfig() Handles Me.LoadConfig
-        ' The expanded setting gets a fixed "Records\VFS" subfolder appended. For example, the
-        ' default "C:\Temp" becomes "C:\Temp\Records\VFS", and a value like "%TEMP%" is expanded
+        ' The expanded setting gets a fixed "Records\VFS" subfolder appended. For example,
+        ' "C:\Temp" becomes "C:\Temp\Records\VFS", and a value like "%TEMP%" is expanded
         ' before the join. This sets TempPath on the same object the Load handler stored as MyVFS.
-        PluginApp.VFS.TempPath = IO.Path.Combine(Environment.ExpandEnvironmentVariables(MyConfig("Cache/TempPath").Value), "Records\VFS")
+        PluginApp.VFS.TempPath = IO.Path.Combine(Environment.ExpandEnvironmentVariables(MyConfig("Cache/TempPath").Value), "Records", "VFS")
 
         With MyPathHistory
             ' The limit comes from PathHistoryCount, which its settings entry bounds to 1..1000.
@@ -271,7 +271,7 @@ Public Class FilerPlugin
             End With
             With .AddCategory("Cache", "一時ファイル", "一時ファイルに関する設定")
                 ' LoadConfig appends "Records\VFS" to this folder to form the VFS temp path.
-                .Add("TempPath", "一時ファイル保存先", "C:\Temp", ConfigTypes.Folder)
+                .Add("TempPath", "一時ファイル保存先", IO.Path.GetTempPath(), ConfigTypes.Folder)
                 ' Storage period for temporary files. Allowed range 0..365, default 0.
                 With .Add("SaveDays", "保存期間", 0)
                     .Min = 0

@@ -12,7 +12,7 @@ Partial Public MustInherit Class CommonArchive
     ''' it.
     ''' </summary>
     Public _Handle As IntPtr
-    Public _Password As String
+    Public _Password As String = ""
 #End Region
 
 #Region "Abstracts"
