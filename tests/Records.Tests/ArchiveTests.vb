@@ -108,8 +108,8 @@ Public Class ArchiveTests
                                       CType(form.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                   End Sub)
         Dim zip As String = Path.Combine(target, "packed.zip")
-        Assert.Equal(New String() {"sub", "a.txt"}, Names(PluginApp.VFS.GetFiles(zip)))
         Assert.Equal("world", IO.File.ReadAllText(PluginApp.VFS.Get(zip & "/sub/b.txt")))
+        Assert.Equal(New String() {"sub", "a.txt"}, Names(PluginApp.VFS.GetFiles(zip)))
     End Sub
 
     <Fact>
