@@ -3361,7 +3361,7 @@ Public Class FilerScript
               ' Each file is rounded up to whole clusters. For example, with 4096-byte clusters
               ' a 5000-byte file counts as 8192 bytes. If GetDiskFreeSpace fails, blocksize
               ' stays 1 and use equals total.
-              use += (l + blocksize - 1) \ blocksize * blocksize
+              use += ((l + blocksize - 1) \ blocksize) * blocksize
               filecount += 1
             Else
               If f.IsParent = False Then
@@ -3554,12 +3554,12 @@ Public Class FilerScript
 
       keywords = New List(Of String)
       For Each key As String In keyword.Split(" ")
-        If key.Trim.Length > 0 AndAlso Not notignore Then
+        If key.Trim.Length > 0 Then
 
-          If findmethod <> 2 Then
-            keyword = keyword.ToUpper()
-            keyword = StrConv(keyword, VbStrConv.Katakana)
-            keyword = StrConv(keyword, VbStrConv.Narrow)
+          If Not notignore AndAlso findmethod <> 2 Then
+            key = key.ToUpper()
+            key = StrConv(key, VbStrConv.Katakana)
+            key = StrConv(key, VbStrConv.Narrow)
           End If
           keywords.Add(key)
         End If

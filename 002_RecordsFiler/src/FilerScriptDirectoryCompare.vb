@@ -309,9 +309,10 @@ Public Class FilerScriptDirectoryCompare
         Dim lastpos As Integer
 
         ' lastpos skips the separator after CurrentPath. Example: "C:\a" gives 5, so
-        ' "C:\a\b\c" becomes "b\c". "C:\" gives 3 because it already ends in a backslash.
+        ' "C:\a\b\c" becomes "b\c". "C:\" gives 3 and "/" gives 1 because they already end
+        ' in a separator.
         lastpos = Me.CurrentPath.Length
-        If Not Me.CurrentPath.EndsWith("\") Then
+        If Not Me.CurrentPath.EndsWith("\") AndAlso Not Me.CurrentPath.EndsWith("/") Then
             lastpos += 1
         End If
         If Not fullpath Then

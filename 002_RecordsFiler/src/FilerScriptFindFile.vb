@@ -157,7 +157,7 @@ Public Class FilerScriptFindFile
         res = FilerThreadReturns.Success
         reader = New RecordsLib.DirectoryReader(Me.Current.Path, "*", Me.Current.SortType, Me.Current.SortReverse)
         lastpos = Me.CurrentPath.Length
-        If Not Me.CurrentPath.EndsWith("\") Then
+        If Not Me.CurrentPath.EndsWith("\") AndAlso Not Me.CurrentPath.EndsWith("/") Then
             lastpos += 1
         End If
         ' filesi(i) is True for an exclusion pattern. The one-element array keeps filesi
@@ -202,8 +202,9 @@ Public Class FilerScriptFindFile
             ' matching include passes the file and a matching exclude rejects it. An exclude
             ' that does not match passes the file unless a later pattern decides otherwise.
             ' Example: with "!*.TMP" then "*.TXT", A.LOG passes because the first pattern does
-            ' not match it. With no patterns at all, nothing passes.
-            filesif = False
+            ' not match it. With no patterns at all, every name passes, so that a search by
+            ' date, size or keyword alone finds files.
+            filesif = (Me._Files.Count = 0)
             If Me._Files.Count > 0 Then
                 For i = 0 To Me._Files.Count - 1
                     If Not filesi(i) Then
