@@ -1,10 +1,11 @@
 /*
  * Stand-in for the Windows DLLs whose entry points RecordsRecordsLib declares with DllImport and
  * this machine lacks: the archive DLLs UNLHA32.DLL, 7-zip32.dll, tar32.dll, unrar32.dll and
- * cab32.dll (ArchiveHandler.vb, Cab.vb) and user32.dll (APIWindow.vb). RecordsRecordsLib.dll.config
- * maps those names to this library (bin/libforward.so). Each export only hands its arguments to a
- * static method of a managed class of RecordsRecordsLib (stubs/ArchiveDLL.vb, stubs/User32.vb),
- * which does the work; the method's Integer or IntPtr result is the export's result.
+ * cab32.dll (ArchiveHandler.vb, Cab.vb) and user32.dll (APIWindow.vb: GetDesktopWindow and the
+ * popup menus). RecordsRecordsLib.dll.config maps those names to this library (bin/libforward.so).
+ * Each export only hands its arguments to a static method of a managed class of RecordsRecordsLib
+ * (stubs/ArchiveDLL.vb, stubs/User32.vb), which does the work; the method's Integer or IntPtr
+ * result is the export's result.
  */
 #include <stdint.h>
 #include <mono/metadata/assembly.h>
@@ -69,3 +70,21 @@ EXPORT int SevenZipGetArchiveType(const char *file)
 
 EXPORT void *GetDesktopWindow(void)
 { return (void *)forward("User32", "GetDesktopWindow", 0, NULL); }
+
+/* user32's popup menus as APIWindow.vb declares them; a MENUITEMINFO or POINT goes on as its address. */
+EXPORT void *CreatePopupMenu(void)
+{ return (void *)forward("User32", "CreatePopupMenu", 0, NULL); }
+EXPORT int DestroyMenu(void *hmenu)
+{ void *a[] = { &hmenu }; return forward("User32", "DestroyMenu", 1, a); }
+EXPORT int GetMenuItemCount(void *hmenu)
+{ void *a[] = { &hmenu }; return forward("User32", "GetMenuItemCount", 1, a); }
+EXPORT int InsertMenuItem(void *hmenu, int item, int bypos, void *mii)
+{ void *a[] = { &hmenu, &item, &bypos, &mii }; return forward("User32", "InsertMenuItem", 4, a); }
+EXPORT int GetMenuItemInfo(void *hmenu, int item, int bypos, void *mii)
+{ void *a[] = { &hmenu, &item, &bypos, &mii }; return forward("User32", "GetMenuItemInfo", 4, a); }
+EXPORT int RemoveMenu(void *hmenu, int pos, int flags)
+{ void *a[] = { &hmenu, &pos, &flags }; return forward("User32", "RemoveMenu", 3, a); }
+EXPORT int TrackPopupMenu(void *hmenu, int flags, int x, int y, int reserved, void *hwnd, void *rect)
+{ void *a[] = { &hmenu, &flags, &x, &y, &hwnd }; return forward("User32", "TrackPopupMenu", 5, a); }
+EXPORT int ClientToScreen(void *hwnd, void *point)
+{ void *a[] = { &hwnd, &point }; return forward("User32", "ClientToScreen", 2, a); }

@@ -217,6 +217,7 @@ Module ContextMenuModule
             uCFlag = 0
             pidlFParent = Nothing
             APISH.SHGetDesktopFolder(psfFParent) ' get the desktop folder
+            If psfFParent Is Nothing Then Return 0 ' no shell here: no shell entries
             psfFParent.ParseDisplayName(hwnd, _
                                         IntPtr.Zero, _
                                         strPath, _
@@ -609,7 +610,7 @@ Retry:
 
             End If
         Catch e As Exception
-            Print(e.Message)
+            MyScript.Print(e.Message)
         End Try
 
         Return -1

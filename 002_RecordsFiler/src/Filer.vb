@@ -674,7 +674,7 @@ Public Partial Class Filer
 									iIconIndex = CInt(sFilename.Substring(iIndex + 1))
 									sFilename = sFilename.Substring(0, iIndex)
 								End If
-								.Image = GetIcon(sFilename, iIconIndex, False)
+								.Image = IconLib.GetIcon(sFilename, iIconIndex, False)
 							Catch ex1 As Exception
 								.DisplayStyle = ToolStripItemDisplayStyle.Text
 							End Try
@@ -695,7 +695,7 @@ Public Partial Class Filer
 										fnm = Regex.Replace(fnm, "(.*?)\s.*", "$1")
 									End If
 									.DisplayStyle = ToolStripItemDisplayStyle.Image
-									.Image = GetIcon(MyScript.Macro(fnm, False), False)
+									.Image = IconLib.GetIcon(MyScript.Macro(fnm, False), False)
 								End If
 							Catch ex2 As Exception
 
