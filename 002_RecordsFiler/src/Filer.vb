@@ -728,6 +728,15 @@ NextToolBar:
 		dviLeft.Drive = MyVFS.GetPathRoot(filLeft.Path)
 		dviRight.Drive = MyVFS.GetPathRoot(filRight.Path)
 	End Sub
+	''' <summary>
+	''' Windows repaints every window inside the Filer; Mono's Refresh reaches only its direct
+	''' children, so the lists of both panes are refreshed as well.
+	''' </summary>
+	Public Overrides Sub Refresh()
+		MyBase.Refresh()
+		filLeft.Refresh()
+		filRight.Refresh()
+	End Sub
 	Private Sub InitFileListBox(ByVal fil As FileListBox)
 		fil.InitControl()
 		MyScript.InitColumn(fil, False)

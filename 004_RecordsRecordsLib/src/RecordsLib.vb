@@ -304,7 +304,7 @@ Public Class FileAssocInfo
     ''' <summary>
     ''' Folders use the "Folder" class key. Files look up the default value of the lower-cased
     ''' extension key. When none is registered, TypeName shows the extension itself and IsOpen
-    ''' stays False.
+    ''' stays False on Windows.
     ''' </summary>
     Public Sub New(ByVal item As FileItem)
         Me.New()
@@ -324,7 +324,10 @@ Public Class FileAssocInfo
                 SetAssocInfo()
             Else
                 _TypeName = _Extension
-                _IsOpen = False
+                ' Linux has no registry of file types: its desktop opens a file through ShellExecute,
+                ' and a .lnk file is a shortcut as CreateShortcut saves it.
+                _IsShortCut = Environment.OSVersion.Platform = PlatformID.Unix And _Extension = ".lnk"
+                _IsOpen = Environment.OSVersion.Platform = PlatformID.Unix And Not _IsShortCut
             End If
 
         End If
