@@ -1,0 +1,78 @@
+Imports System.Reflection
+Imports Records.RecordsLib
+
+Public Class ScriptTests
+    ''' <summary>
+    ''' Writes source as the script file, sets Script/Path, Script/ScriptType and the given
+    ''' Script/Event entries ("Name=Function"), loads it through PluginApp.Script as Sub Main does,
+    ''' runs test and sets everything back.
+    ''' </summary>
+    Private Shared Sub WithScript(ByVal type As String, ByVal source As String, ByVal events As String(), ByVal test As Action)
+        App.Start()
+        Dim file As String = Path.Combine(App.MakeFolder(), "test.js")
+        IO.File.WriteAllText(file, source, Text.Encoding.GetEncoding("Shift_jis"))
+        Dim saved As String = PluginApp.Config("Script/ScriptType").Value
+        Try
+            PluginApp.Config("Script/Path").Value = If(source Is Nothing, "", file)
+            PluginApp.Config("Script/ScriptType").Value = type
+            For Each e As String In events
+                PluginApp.Config("Script/Event/" & e.Split("="c)(0)).Value = e.Split("="c)(1)
+            Next
+            App.Run(Sub() PluginApp.Script.InitScript())
+            test()
+        Finally
+            PluginApp.Config("Script/Path").Value = ""
+            PluginApp.Config("Script/ScriptType").Value = saved
+            For Each e As String In events
+                PluginApp.Config("Script/Event/" & e.Split("="c)(0)).Value = ""
+            Next
+            App.Run(Sub() PluginApp.Script.InitScript())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ABoundScriptFunctionAndAnEventCallFilerMethods()
+        Dim folder As String = App.MakeFolder()
+        IO.File.WriteAllText(Path.Combine(folder, "a.txt"), "a")
+        IO.File.WriteAllText(Path.Combine(folder, "b.txt"), "b")
+        Dim source As String =
+            "function MyFunc(path) {" & vbCrLf &
+            "  Filer.ChangeDirectory(path);" & vbCrLf &
+            "}" & vbCrLf &
+            "function Marked() {" & vbCrLf &
+            "  Filer.SelectMask('B.*');" & vbCrLf &
+            "}" & vbCrLf
+        WithScript("JavaScript", source, {"ChangeDirectory=Marked"},
+            Sub()
+                App.Command("MyFunc(""" & folder & """)")
+                Assert.Equal(folder, App.Script.Current.Path)
+                Assert.Equal(1, App.Run(Function() App.Script.GetSelectedItemCount()))
+                Assert.Equal("b.txt", App.Run(Function() App.Script.GetSelectedItem(0).FileName))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AScriptErrorShowsItsLine()
+        Dim source As String =
+            "function Broken() {" & vbCrLf &
+            "  var x = 1;" & vbCrLf &
+            "  Filer.ChangeDirectory(nowhere);" & vbCrLf &
+            "}" & vbCrLf
+        WithScript("JScript", source, {},
+            Sub()
+                Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() App.Command("Broken")).InnerException
+                Assert.IsType(Of PluginException)(ex)
+                Assert.Contains("(Line:3)nowhere is not defined", ex.Message)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub VBScriptIsReportedAsAScriptErrorForWantOfAnEngine()
+        WithScript("VBScript", Nothing, {},
+            Sub()
+                Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() App.Command("MyFunc")).InnerException
+                Assert.IsType(Of PluginException)(ex)
+                Assert.Contains("VBScript を実行するスクリプトエンジンがありません。", ex.Message)
+            End Sub)
+    End Sub
+End Class
