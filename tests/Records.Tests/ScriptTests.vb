@@ -51,28 +51,21 @@ Public Class ScriptTests
             End Sub)
     End Sub
 
+    ''' <summary>Runs a command that must fail and gives the message of its PluginException.</summary>
+    Private Shared Function ErrorOf(ByVal command As String) As String
+        Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() App.Command(command)).InnerException
+        Assert.IsType(Of PluginException)(ex)
+        Return ex.Message
+    End Function
+
     <Fact>
-    Public Sub AScriptErrorShowsItsLine()
+    Public Sub AScriptErrorShowsItsLineAndVBScriptHasNoEngine()
         Dim source As String =
             "function Broken() {" & vbCrLf &
             "  var x = 1;" & vbCrLf &
             "  Filer.ChangeDirectory(nowhere);" & vbCrLf &
             "}" & vbCrLf
-        WithScript("JScript", source, {},
-            Sub()
-                Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() App.Command("Broken")).InnerException
-                Assert.IsType(Of PluginException)(ex)
-                Assert.Contains("(Line:3)nowhere is not defined", ex.Message)
-            End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub VBScriptIsReportedAsAScriptErrorForWantOfAnEngine()
-        WithScript("VBScript", Nothing, {},
-            Sub()
-                Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() App.Command("MyFunc")).InnerException
-                Assert.IsType(Of PluginException)(ex)
-                Assert.Contains("VBScript を実行するスクリプトエンジンがありません。", ex.Message)
-            End Sub)
+        WithScript("JScript", source, {}, Sub() Assert.Contains("(Line:3)nowhere is not defined", ErrorOf("Broken")))
+        WithScript("VBScript", Nothing, {}, Sub() Assert.Contains("VBScript を実行するスクリプトエンジンがありません。", ErrorOf("MyFunc")))
     End Sub
 End Class
