@@ -7,7 +7,8 @@ Imports Records.Filer
 
 ''' <summary>
 ''' Starts Records once for the test run the way its Sub Main does, on a thread of its own that
-''' runs the main window's message loop, and runs test code on that thread.
+''' runs the main window's message loop, and runs test code on that thread. A test calls Start
+''' before it touches PluginApp, whose first user becomes the program's thread.
 ''' </summary>
 Public NotInheritable Class App
     ''' <summary>

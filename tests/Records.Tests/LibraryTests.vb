@@ -9,6 +9,7 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub GetFilesListsAFolderSortedByNameAndBySize()
+        App.Start()
         Dim folder As String = MakeFolder()
         File.WriteAllText(Path.Combine(folder, "b.txt"), "12345")
         File.WriteAllText(Path.Combine(folder, "A.txt"), "1234567890")
