@@ -8,7 +8,8 @@ Public Class frmConfig
 
 	Private Sub lstPlugins_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstPlugins.SelectedIndexChanged
 		If lstPlugins.SelectedIndex >= 0 Then
-			If PluginApp.Plugins.Item(lstPlugins.SelectedIndex).HasConfig Then
+			' The list leaves the Filer out, so its index counts only the other plugins.
+			If PluginApp.Plugins.FindAll(Function(ap) ap.Name <> "Filer")(lstPlugins.SelectedIndex).HasConfig Then
 				btnPluginConfig.Enabled = True
 			Else
 				btnPluginConfig.Enabled = False

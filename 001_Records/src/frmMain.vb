@@ -265,11 +265,11 @@ Partial Public Class frmMain
 
     Private Sub mniHome_Config_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHome_Config.Click
         Dim frm As New frmConfig
-        ' Nothing is reloaded when the dialog is cancelled. The theme is applied before plugins
-        ' reload their settings.
+        ' Nothing is reloaded when the dialog is cancelled. Plugins reload their settings before
+        ' the theme resizes the tabs, so the Filer lays out the columns it has been given.
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ChangeTheme()
             RefreshConfig()
+            ChangeTheme()
             RefreshPlugin()
         End If
     End Sub
@@ -339,6 +339,8 @@ Partial Public Class frmMain
         ' RefreshPlugin then runs once more with the control registered.
         Dim p As TabPage = New TabPage
         Dim ctrl As PluginControl = CType(sender, PluginControl)
+        ' LoadControl raises Load with Nothing when no plugin exports the type; no tab is made.
+        If ctrl Is Nothing Then Return
         ctrl.Dock = DockStyle.Fill
         AddHandler ctrl.TitleChange, AddressOf PluginEvent_TitleChange
         p.Text = ctrl.Title
@@ -363,6 +365,9 @@ Partial Public Class frmMain
                     tabMain.SelectedIndex = i
                 End If
             Next
+            ' Without a parent tab the first tab is selected, as Windows does; Mono would leave the
+            ' next page selected but hidden.
+            If tabMain.SelectedTab Is p AndAlso tabMain.TabCount > 1 Then tabMain.SelectedIndex = If(tabMain.SelectedIndex = 0, 1, 0)
             tabMain.TabPages.Remove(p)
             p.Controls.Remove(ctrl)
         End If
@@ -534,6 +539,9 @@ Partial Public Class frmMain
                 stsMain.Items.Add(tsi)
             Next
         End If
+        ' An empty status strip has no height under Mono, so the tab size is taken again with the
+        ' items in place.
+        InitTabSize()
     End Sub
 
     Private Sub RefreshConfig()

@@ -546,6 +546,8 @@ Public Class FileListBox
 
     Private Sub FileListBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ClearIcon()
+        ' The icon loader is shared by every list; a closed list no longer takes its LoadIcon.
+        _IconLoader = Nothing
     End Sub
 
 

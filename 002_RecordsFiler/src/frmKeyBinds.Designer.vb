@@ -90,7 +90,6 @@ Partial Class frmKeyBinds
 		Me.btnApply.TabIndex = 3
 		Me.btnApply.Text = "適用"
 		Me.btnApply.UseVisualStyleBackColor = True
-		Me.btnApply.Visible = False
 		'
 		'btnImport
 		'
@@ -100,7 +99,6 @@ Partial Class frmKeyBinds
 		Me.btnImport.TabIndex = 1
 		Me.btnImport.Text = "インポート"
 		Me.btnImport.UseVisualStyleBackColor = True
-		Me.btnImport.Visible = False
 		'
 		'btnExport
 		'
@@ -110,7 +108,6 @@ Partial Class frmKeyBinds
 		Me.btnExport.TabIndex = 2
 		Me.btnExport.Text = "エクスポート"
 		Me.btnExport.UseVisualStyleBackColor = True
-		Me.btnExport.Visible = False
 		'
 		'dlgSave
 		'

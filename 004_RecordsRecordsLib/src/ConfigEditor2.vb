@@ -642,7 +642,7 @@ Public Class ConfigEditor2
                 RemoveHandler ctl.TextChanged, AddressOf DropDown_TextChanged
                 RemoveHandler ctl.KeyUp, AddressOf DropDown_KeyUp
                 RemoveHandler ctl.SelectedValueChanged, AddressOf DropDown_SelectedValueChanged
-                RemoveHandler item.Button.Click, AddressOf OpenDialogButton_Click
+                RemoveHandler item.Button.Click, AddressOf CommandBuilderButton_Click
             Case ConfigTypes.DropDownRef
                 If config.ReadOnly = True Then Return
                 Dim ctl As ComboBox = CType(item.Control, ComboBox)

@@ -310,6 +310,11 @@ Public Class MessageForm
             Case MessageStyle.Selector
                 _Result = MessageResult.Cancel
                 _SelectedItem = Nothing
+            Case MessageStyle.IncrementalSearch
+                ' ↓ ボタンは↓キーと同じく次を検索する
+                _TextChangeMethod.Invoke(_MethodInstance, _
+                    New Object() {txtInput.Text, chk1.Checked, MessageResult.Next})
+                Exit Sub
         End Select
 
         Me.Close()
@@ -321,9 +326,24 @@ Public Class MessageForm
                 _Result = MessageResult.Cancel
             Case MessageStyle.AbortRetryIgnore
                 _Result = MessageResult.Ignore
+            Case MessageStyle.IncrementalSearch
+                ' ↑ ボタンは↑キーと同じく前を検索する
+                _TextChangeMethod.Invoke(_MethodInstance, _
+                    New Object() {txtInput.Text, chk1.Checked, MessageResult.Previous})
+                Exit Sub
         End Select
 
         Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' ファイル参照. 選んだファイルのパスを入力欄に入れます.
+    ''' </summary>
+    Private Sub btnReference_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReference.Click
+        Using dlg As New OpenFileDialog
+            dlg.FileName = txtInput.Text
+            If dlg.ShowDialog(Me) = DialogResult.OK Then txtInput.Text = dlg.FileName
+        End Using
     End Sub
 
     Public Sub InitForm()
@@ -730,6 +750,8 @@ Public Class MessageForm
                 btn1.Text = "OK"
                 btn2.Text = ChrW(&H2193)
                 btn3.Text = ChrW(&H2191)
+                ' ↓ は検索を続けるボタンなので、押してもダイアログを閉じない
+                btn2.DialogResult = DialogResult.None
 
                 chkIsEnabled = True
 
