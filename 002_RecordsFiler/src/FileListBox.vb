@@ -544,8 +544,12 @@ Public Class FileListBox
         End Set
     End Property
 
+    ''' <summary>
+    ''' The shared icon loader is let go, so its LoadIcon no longer reaches a closed list.
+    ''' </summary>
     Private Sub FileListBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ClearIcon()
+        _IconLoader = Nothing
     End Sub
 
 
@@ -1684,9 +1688,16 @@ Public Class FileListBox
             If col Is Nothing Then
                 PluginMessage.Show(Common.MyPlugin.GetMessage("DirectoryNotFound"), MessageStyle.Information)
 
-                _Path = Common.MyVFS.FindLiveDirectory(_Path)
-                ReadPath()
-                Exit Sub
+                ' FindLiveDirectory gives the path back when no other folder can be listed; the
+                ' pane is then shown empty rather than read again.
+                Dim live As String = Common.MyVFS.FindLiveDirectory(_Path)
+                If live <> _Path Then
+                    _Path = live
+                    ReadPath()
+                    Exit Sub
+                End If
+                col = New FileItemCollection
+                col.Virtual = False
             End If
 
             If col Is Nothing Then Throw New Exception

@@ -279,15 +279,15 @@ Public Partial Class Filer
 
 	Private Sub filLeft_ChangeSort(ByVal sender As Object, ByVal e As System.EventArgs) Handles filLeft.ChangeSort
 		If MyConfig("Session/SaveSort").Value = True Then
-			PluginApp.Session("Filer", "SortLeft.Type") = Current.SortType
-			PluginApp.Session("Filer", "SortLeft.Reverse") = Current.SortReverse
+			PluginApp.Session("Filer", "SortLeft.Type") = filLeft.SortType
+			PluginApp.Session("Filer", "SortLeft.Reverse") = filLeft.SortReverse
 		End If
 	End Sub
 
 	Private Sub filRight_ChangeSort(ByVal sender As Object, ByVal e As System.EventArgs) Handles filRight.ChangeSort
 		If MyConfig("Session/SaveSort").Value = True Then
-			PluginApp.Session("Filer", "SortRight.Type") = Current.SortType
-			PluginApp.Session("Filer", "SortRight.Reverse") = Current.SortReverse
+			PluginApp.Session("Filer", "SortRight.Type") = filRight.SortType
+			PluginApp.Session("Filer", "SortRight.Reverse") = filRight.SortReverse
 		End If
 	End Sub
 
@@ -640,9 +640,12 @@ Public Partial Class Filer
 					For Each gdrive As DriveItem In MyVFS.DriveItems
 						Dim dai As DriveAssocInfo = New DriveAssocInfo(gdrive)
 						Dim tsib As ToolStripButton = New ToolStripButton
+						' A drive such as "C:\" goes by its letter; a mount point such as "/" has none
+						' and goes by its name.
+						Dim hasletter As Boolean = (gdrive.Name.IndexOf(":") = 1)
 						With tsib
-							.Text = gdrive.Letter
-							.Tag = String.Format("ChangeDirectory(""{0}:"")", gdrive.Letter)
+							.Text = If(hasletter, gdrive.Letter, gdrive.Name)
+							.Tag = String.Format("ChangeDirectory(""{0}"")", If(hasletter, gdrive.Letter & ":", gdrive.Name))
 							.Image = dai.SmallIcon
 							.DisplayStyle = ToolStripItemDisplayStyle.ImageAndText
 						End With
@@ -720,6 +723,16 @@ NextToolBar:
 		AddHandler viewer.UnloadViewer, AddressOf UnloadViewer
 	End Sub
 	
+	''' <summary>
+	''' Mono's Invalidate(True) reaches only the direct children, so the panes inside the split
+	''' containers are refreshed themselves.
+	''' </summary>
+	Public Overrides Sub Refresh()
+		MyBase.Refresh()
+		filLeft.Refresh()
+		filRight.Refresh()
+	End Sub
+
 	Public Sub RefreshSelectedInfo()
 		filLeft.RefreshSelectedInfo()
 		filRight.RefreshSelectedInfo()
@@ -816,6 +829,7 @@ NextToolBar:
 					MyScript.Key = keycode
 					MyScript.Shift = shift
 					MyScript.Control = control
+					MyScript.Alt = alt
 					MyScript.ExecuteCommand(kc.Invoker)
 					If keycode = Keys.Enter And Not MyScript.CursorMoved And Not MyScript.ExecutingScript And _DownAfterOpen Then
 						MyScript.CursorDown(False)

@@ -1430,8 +1430,9 @@ Public Class FilerScript
           free = GetSizeText(di.TotalFreeSpace)
           total = GetSizeText(di.TotalSize)
         End If
+        ' A mount point such as "/" keeps its name, as it has no drive letter.
         items.Add(New Windows.Forms.ListViewItem( _
-                  New String() {ChompSep(di.Name), _
+                  New String() {If(di.Name.IndexOf(":") = 1, ChompSep(di.Name), di.Name), _
                                 di.VolumeLabel, _
                                 di.DriveItemTypeText, _
                                 free, _
@@ -2516,7 +2517,7 @@ Public Class FilerScript
           ChangeDirectory(name)
         Else
           Reload(True)
-          SetCursorPostion(name)
+          SetCursorPosition(name)
         End If
       Catch ex1 As PluginException
         Throw ex1
@@ -3837,7 +3838,7 @@ Public Class FilerScript
 #End Region
 
 #Region "カーソル位置の設定"
-  Public Sub SetCursorPostion(ByVal filename As String)
+  Public Sub SetCursorPosition(ByVal filename As String)
     Current.SetCursorPosition(filename)
   End Sub
 #End Region
@@ -4656,7 +4657,7 @@ MacroBreak:
             Current.Refresh()
             Exit Try
           Case "SelectFile"
-            ReverseFile()
+            SelectFile()
             Current.Refresh()
             Exit Try
 
