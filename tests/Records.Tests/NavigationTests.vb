@@ -143,11 +143,14 @@ Public Class ListingTests
 
     <Fact>
     Public Sub EachPaneSavesItsOwnSortInTheSession()
+        App.Start()
         Dim folder As String = FilerAccess.MakeFolder("a.txt")
         Dim save As Config = PluginApp.Config("Session/SaveSort")
         save.Value = True
         Try
             FilerAccess.Open(folder)
+            App.Run(Sub() App.Script.Opposite.SortType = FileItemsSortType.FileName)
+            App.Command("Sort(2, False)")
             App.Command("Sort(3, True)")
             ' Reading the opposite pane raises its ChangeSort while this pane is current.
             App.Command("OppositeDirectoryToCurrent")
@@ -248,6 +251,7 @@ Public Class NavigationTests
     Public Sub PathMaskKeepsFoldersAndTheFilesItNames()
         Dim folder As String = FilerAccess.MakeFolder("d/", "a.txt", "b.TXT", "c.bak", "e.log")
         FilerAccess.Open(folder)
+        App.Command("Sort(2, False)")
         App.Command("PathMaskDialog", Sub(form)
                                           Dim mf As MessageForm = CType(form, MessageForm)
                                           mf.Value = "*.txt"
@@ -508,6 +512,7 @@ Public Class LayoutTests
 
     <Fact>
     Public Sub ColumnWidthsAreSavedAndReset()
+        App.Start()
         Dim size As Config = PluginApp.Config("View/Columns").Items(3)("Width")
         Dim saved As Object = size.Value
         Try
