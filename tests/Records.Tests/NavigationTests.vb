@@ -317,6 +317,8 @@ Public Class SelectionTests
         Assert.Empty(FilerAccess.Marked())
         App.Command("SelectMask(""*.TXT,*.nothing"")")
         Assert.Equal(New String() {"a.txt", "b.txt"}, FilerAccess.Marked())
+        App.Command("SetCursorPosition(""b.txt"")")
+        Assert.Equal("b.txt", FilerAccess.CursorName())
         App.Command("CursorEnd")
         Assert.Equal("c.log", FilerAccess.CursorName())
 
