@@ -83,7 +83,7 @@ Public Class ArchiveTests
         Try
             App.Command("ChangeOppositeDirectory(""" & target & """)")
             App.Command("ChangeDirectory(""" & folder & """)")
-            App.Command("SetCursorPostion(""t.zip"")")
+            App.Command("SetCursorPosition(""t.zip"")")
             App.Command("UnPack")
         Finally
             setting.Value = "None"

@@ -44,12 +44,12 @@ Public Class ShellTests
         Dim folder As String = MakeFolder()
         Directory.CreateDirectory(Path.Combine(folder, "sub"))
         App.Command("Reload")
-        App.Command("SetCursorPostion(""sub"")")
+        App.Command("SetCursorPosition(""sub"")")
         App.Command("Open")
         Assert.Equal(Path.Combine(folder, "sub"), App.Script.Current.Path)
 
         App.Command("ChangeDirectoryToParent")
-        App.Command("SetCursorPostion(""rec.sh"")")
+        App.Command("SetCursorPosition(""rec.sh"")")
         App.Command("Open")
         Assert.Equal("|" & folder, Ran(folder))
 
@@ -75,7 +75,7 @@ Public Class ShellTests
     Public Sub CommandDirectRunsTheTypedCommandWithItsMacros()
         Dim folder As String = MakeFolder()
         Dim prompt As String = Nothing
-        App.Command("SetCursorPostion(""a.txt"")")
+        App.Command("SetCursorPosition(""a.txt"")")
         App.Command("CommandDirect(""<I:内部コマンド/スクリプトを実行>"")",
                     Sub(form)
                         prompt = CType(form, MessageForm).Message
@@ -89,7 +89,7 @@ Public Class ShellTests
     <Fact>
     Public Sub MacrosGiveTheCursorItemAndThePanesFolders()
         Dim folder As String = MakeFolder()
-        App.Command("SetCursorPostion(""a.txt"")")
+        App.Command("SetCursorPosition(""a.txt"")")
         Dim s As FilerScript = App.Script
         Dim p As String = Path.Combine(folder, "a.txt")
         Assert.Equal("""a.txt"" """ & p & """ " & p & " """ & folder & "/""",
@@ -100,13 +100,13 @@ Public Class ShellTests
     <Fact>
     Public Sub ViewRunsTheViewerOfTheGivenTypeAndEditTheDefaultEditor()
         Dim folder As String = MakeFolder()
-        App.Command("SetCursorPostion(""a.txt"")")
+        App.Command("SetCursorPosition(""a.txt"")")
         Dim text As Config = PluginApp.Config("Viewers").FindChild("Type", "Text")
         WithCommand(text, "ChangeDirectory(""" & Path.GetTempPath() & """)", "View(""text"")")
         Assert.Equal(Path.GetTempPath().TrimEnd("/"c), App.Script.Current.Path)
 
         App.Command("ChangeDirectory(""" & folder & """)")
-        App.Command("SetCursorPostion(""a.txt"")")
+        App.Command("SetCursorPosition(""a.txt"")")
         ' The shell has no "edit" verb here, so the Default editor runs.
         WithCommand(PluginApp.Config("Editors").FindChild("Type", "Default"), "Shell(""sh rec.sh <P>"")", "Edit")
         Assert.Equal(Path.Combine(folder, "a.txt") & "|" & folder, Ran(folder))
@@ -115,7 +115,7 @@ Public Class ShellTests
     <Fact>
     Public Sub PropertyDialogReportsThatThereIsNoPropertiesSheet()
         MakeFolder()
-        App.Command("SetCursorPostion(""a.txt"")")
+        App.Command("SetCursorPosition(""a.txt"")")
         Dim message As String = Nothing
         Dim ex As Exception = Record.Exception(
             Sub() App.Command("PropertyDialog", Sub(form)
