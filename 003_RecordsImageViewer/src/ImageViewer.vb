@@ -121,7 +121,7 @@ Partial Public Class ImageViewer
         value = PluginApp.Utils.GetKeyValue(keyData And Keys.KeyCode)
         If value <> "" Then
             config = MyConfig("KeyBinds").FindChild("Key", value)
-            If Not (config Is Nothing) Then
+            If Not (config Is Nothing) AndAlso Not (config(skey) Is Nothing) Then
                 ' _Event stops each scroll bar change made by the command from repainting; one
                 ' Refresh follows.
                 _Event = True
@@ -342,11 +342,16 @@ Partial Public Class ImageViewer
                         Case 1
                             ' Nothing...
                         Case 2
-                            _Bitmap.RotateFlip(RotateFlipType.RotateNoneFlipX)
+                            ' Mono's libgdiplus loses a flip without a turn once the bitmap has
+                            ' been drawn on, so each flip here is a turn back and a turn with a
+                            ' flip.
+                            _Bitmap.RotateFlip(RotateFlipType.Rotate270FlipNone)
+                            _Bitmap.RotateFlip(RotateFlipType.Rotate90FlipX)
                         Case 3
                             ' 上下反転後左右反転
                             _Bitmap.RotateFlip(RotateFlipType.Rotate180FlipNone)
                         Case 4
+                            _Bitmap.RotateFlip(RotateFlipType.Rotate90FlipNone)
                             _Bitmap.RotateFlip(RotateFlipType.Rotate90FlipX)
                         Case 5
                             ' 上下反転後右90度回転
@@ -642,10 +647,13 @@ Partial Public Class ImageViewer
                     _Bitmap.RotateFlip(RotateFlipType.Rotate270FlipNone)
                     InitPictureBox()
                 Case "ImageVerticalFlip"
-                    _Bitmap.RotateFlip(RotateFlipType.RotateNoneFlipX)
+                    ' Flips are made of two turns, as in LoadImage (libgdiplus).
+                    _Bitmap.RotateFlip(RotateFlipType.Rotate270FlipNone)
+                    _Bitmap.RotateFlip(RotateFlipType.Rotate90FlipX)
                     InitPictureBox()
                 Case "ImageHorizonFlip"
-                    _Bitmap.RotateFlip(RotateFlipType.Rotate180FlipX)
+                    _Bitmap.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                    _Bitmap.RotateFlip(RotateFlipType.Rotate90FlipX)
                     InitPictureBox()
                 Case "ImageUp"
                     ' "/" gives a Double that is rounded when stored. One step is a tenth of
