@@ -10,6 +10,16 @@ Imports Viewer = Records.ImageViewer.ImageViewer
 ''' its key bindings and menus.
 ''' </summary>
 Public Class ImageViewerTests
+    ''' <summary>
+    ''' Starts the program. A test that reaches PluginApp before the program starts (LibraryTests)
+    ''' makes its own thread PluginApp.Thread, and the program's dialogs would then wait on the
+    ''' program's thread for themselves; the program's thread is put back, as when it starts alone.
+    ''' </summary>
+    Shared Sub New()
+        App.Start()
+        App.Run(Sub() GetType(PluginApp).GetField("_Thread", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Threading.Thread.CurrentThread))
+    End Sub
+
     ''' <summary>Writes a w x h image in back with a red top-left pixel.</summary>
     Private Shared Sub MakeImage(ByVal file As String, ByVal w As Integer, ByVal h As Integer, ByVal format As ImageFormat, Optional ByVal back As Integer = 100)
         Using b As New Bitmap(w, h)
@@ -79,9 +89,10 @@ Public Class ImageViewerTests
 
     ''' <summary>Closes the viewer (Esc; the first one leaves full screen).</summary>
     Private Shared Sub Close(ByVal v As Viewer)
-        Do Until App.Run(Function() v.IsDisposed)
+        For i As Integer = 1 To 2
+            If App.Run(Function() v.IsDisposed) Then Exit For
             Key(v, Keys.Escape)
-        Loop
+        Next
     End Sub
 
     ''' <summary>A copy of the bitmap the viewer works on.</summary>
@@ -111,7 +122,6 @@ Public Class ImageViewerTests
 
     ''' <summary>The size of a plugin's tab, which the viewer fills.</summary>
     Private Shared Function TabSize() As Size
-        App.Start()
         Return App.Run(Function() PluginApp.ActiveControl.ClientSize)
     End Function
 
@@ -414,13 +424,12 @@ Public Class ImageViewerTests
             Assert.False(App.Run(Function() PluginApp.Form.FullScreen))
             Assert.IsType(Of TabPage)(App.Run(Function() v.Parent))
 
-            Dim edited As String = Path.Combine(folder, "a.png.edited")
-            WithImageEditor("Shell(""cp <P> <P>.edited"")", Sub() Key(v, Keys.E))
-            For i As Integer = 1 To 50
-                If File.Exists(edited) Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-            Assert.True(File.Exists(edited))
+            ' The editor registered for images gets the file; here it is another viewer.
+            WithImageEditor("CreateViewer(""ImageViewer"")", Sub() Key(v, Keys.E))
+            Dim editor As Viewer = App.Run(Function() CType(PluginApp.ActiveControl, Viewer))
+            Assert.NotSame(v, editor)
+            Assert.Equal(Path.Combine(folder, "a.png"), App.Run(Function() editor.SelectedItem.FullName))
+            Close(editor)
 
             Key(v, Keys.Space)
             Key(v, Keys.Escape)
@@ -440,7 +449,7 @@ Public Class ImageViewerTests
                     Key(v, k)
                 Next
                 Dim buttons As New List(Of String)
-                WithImageEditor("Shell(""/no/such/editor <P>"")",
+                WithImageEditor("ChangeDirectory(""<P>"")",
                                 Sub() Key(v, Keys.E, Sub(f)
                                                          Dim ok As Button = f.Controls.OfType(Of Button).Single(Function(b) b.Visible)
                                                          buttons.Add(ok.Text)
