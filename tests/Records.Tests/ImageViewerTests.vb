@@ -10,14 +10,8 @@ Imports Viewer = Records.ImageViewer.ImageViewer
 ''' its key bindings and menus.
 ''' </summary>
 Public Class ImageViewerTests
-    ''' <summary>
-    ''' Starts the program. A test that reaches PluginApp before the program starts (LibraryTests)
-    ''' makes its own thread PluginApp.Thread, and the program's dialogs would then wait on the
-    ''' program's thread for themselves; the program's thread is put back, as when it starts alone.
-    ''' </summary>
     Shared Sub New()
         App.Start()
-        App.Run(Sub() GetType(PluginApp).GetField("_Thread", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Threading.Thread.CurrentThread))
     End Sub
 
     ''' <summary>Writes a w x h image in back with a red top-left pixel.</summary>
@@ -61,7 +55,7 @@ Public Class ImageViewerTests
     ''' <summary>Changes the Filer to folder, puts the cursor on name and views it.</summary>
     Private Shared Function Open(ByVal folder As String, ByVal name As String) As Viewer
         App.Command("ChangeDirectory(""" & folder & """)")
-        App.Command("SetCursorPostion(""" & name & """)")
+        App.Command("SetCursorPosition(""" & name & """)")
         App.Command("View(""Image"")")
         Return App.Run(Function() CType(PluginApp.ActiveControl, Viewer))
     End Function
