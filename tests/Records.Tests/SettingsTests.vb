@@ -120,7 +120,7 @@ Public Class SettingsTests
                                             If TypeOf form Is frmConfig Then
                                                 Dim frm As frmConfig = CType(form, frmConfig)
                                                 frm.tabConfig.SelectedTab = CType(frm.lstPlugins.Parent, TabPage)
-                                                For i As Integer = 0 To 1
+                                                For i As Integer = frm.lstPlugins.Items.Count - 2 To frm.lstPlugins.Items.Count - 1
                                                     frm.lstPlugins.SelectedIndex = i
                                                     enabled.Add(frm.btnPluginConfig.Enabled)
                                                 Next
