@@ -787,11 +787,10 @@ Public Class CodePageUtils
         x.Sort()
 
         If x(3) > (BOL * 0.9) Then
-            ' This is checked before asking whose score is highest, so whenever k equals h the
-            ' result is Shift_JIS or EUC. Whichever saw more two-byte characters wins, and EUC
-            ' wins a tie. Pure ASCII gives k = h with c = cce = 0, so it comes out as EUC. An
-            ' empty file also ends here with every count 0.
-            If k = h Then
+            ' When Shift_JIS and EUC share the highest score, whichever saw more two-byte
+            ' characters wins, and EUC wins a tie. Pure ASCII gives k = h with c = cce = 0, so it
+            ' comes out as EUC. An empty file also ends here with every count 0.
+            If k = h And x(3) = k Then
                 If c > cce Then
                     Return CodePageValue.ShiftJIS
                 Else

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports Records.RecordsLib
-Imports Utils = Records.RecordsLib.PluginApp.Utils
+Imports Records.RecordsLib.PluginApp
 
 Public Class TextViewerPlugin
 	Inherits RecordsLib.Plugin
