@@ -590,6 +590,8 @@ Public Class TextViewer
         Catch ex As Exception
             PluginMessage.Show(MyPlugin.GetMessage("UnknownError", ex.Message), MessageStyle.Warning, "", Nothing)
         End Try
+        ' Mono gives the focus back to no control when a dialog (search, not found, settings) closes.
+        If Not IsDisposed Then Focus()
         Return True
     End Function
 
