@@ -787,10 +787,12 @@ Public Class CodePageUtils
         x.Sort()
 
         If x(3) > (BOL * 0.9) Then
-            ' When Shift_JIS and EUC share the highest score, whichever saw more two-byte
-            ' characters wins, and EUC wins a tie. Pure ASCII gives k = h with c = cce = 0, so it
-            ' comes out as EUC. An empty file also ends here with every count 0.
-            If k = h And x(3) = k Then
+            ' This is checked before asking whose score is highest, so whenever k equals h above
+            ' 0 the result is Shift_JIS or EUC. Whichever saw more two-byte characters wins, and
+            ' EUC wins a tie. Pure ASCII gives k = h with c = cce = 0, so it comes out as EUC.
+            ' When both scans reject the first byte (k = h = 0, as at a UTF-16 byte order mark),
+            ' the highest score decides; an empty file then comes out as Shift_JIS.
+            If k = h And k > 0 Then
                 If c > cce Then
                     Return CodePageValue.ShiftJIS
                 Else

@@ -32,7 +32,10 @@ Public Class TextViewerTests
         App.Command("ChangeDirectory(""" & folder & """)")
         App.Run(Sub() App.Script.Current.SetCursorPosition(name))
         App.Command("View(""Text"")")
-        Return App.Run(Function() CType(PluginApp.ActiveControl, TextViewerControl))
+        Dim v As TextViewerControl = App.Run(Function() CType(PluginApp.ActiveControl, TextViewerControl))
+        ' A paint lays out the line number column, which the mouse handlers measure from.
+        App.Run(Sub() v.picTextViewer.Refresh())
+        Return v
     End Function
 
     ''' <summary>
@@ -99,10 +102,7 @@ Public Class TextViewerTests
             Assert.Equal(f.Status, Status(v))
             Assert.Equal(Sample, v.Text)
             ' Line numbers: the status shows the logical line of the top row and of the last row.
-            Assert.Equal("1/81", App.Run(Function()
-                                             Application.DoEvents()
-                                             Return v.tsiLineInfo.Text
-                                         End Function))
+            Assert.Equal("1/81", App.Run(Function() v.tsiLineInfo.Text))
             Close(v)
         Next
     End Sub
@@ -194,5 +194,113 @@ Public Class TextViewerTests
                                           End Sub)
         Assert.Equal("犬 は見つかりませんでした。", message)
         Close(v)
+    End Sub
+    <Fact>
+    Public Sub MouseSelectsARangeOrAWordAndCtrlCCopiesIt()
+        Dim v As TextViewerControl = ViewFile("m.txt", ShiftJis().GetBytes(Sample))
+        Assert.Equal("Hello ABCabc 123" & vbCrLf, CopyRow(v, 2))
+        Mouse(v, "MouseDoubleClick", 0, 2)
+        Press(v, Keys.Control Or Keys.C)
+        Assert.Equal("Hello", App.Run(Function() Clipboard.GetText()))
+        Press(v, Keys.Control Or Keys.A)
+        Press(v, Keys.Control Or Keys.C)
+        Assert.Equal(Sample, App.Run(Function() Clipboard.GetText()))
+        Close(v)
+    End Sub
+
+    <Fact>
+    Public Sub KeysAndWheelScrollAndEEditsAtTheTopLine()
+        Dim v As TextViewerControl = ViewFile("k.txt", ShiftJis().GetBytes(Sample))
+        Dim page As Integer = App.Run(Function() v.vscTextViewer.LargeChange)
+        Press(v, Keys.Down)
+        Press(v, Keys.PageDown)
+        Assert.Equal(1 + page, App.Run(Function() v.LineValue))
+        Press(v, Keys.Up)
+        Assert.Equal(page, App.Run(Function() v.LineValue))
+        App.Run(Sub() GetType(Control).GetMethod("OnMouseWheel", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(v, New Object() {New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120)}))
+        Assert.Equal(page + SystemInformation.MouseWheelScrollLines, App.Run(Function() v.LineValue))
+        Press(v, Keys.End)
+        ' 81 rows: the last page ends on the last row.
+        Assert.Equal(81 - page, App.Run(Function() v.LineValue))
+        Press(v, Keys.Home)
+        Press(v, Keys.PageDown)
+
+        Dim editor As Config = PluginApp.Config("Editors").Items.Cast(Of Config).First(Function(c) c("Type").Value = "Text")
+        Dim command As String = editor("Command").Value
+        Try
+            editor("Command").Value = "SetClipboard(""<LINE>"")"
+            Press(v, Keys.E)
+            Assert.Equal(CStr(page + 1), App.Run(Function() Clipboard.GetText()))
+        Finally
+            editor("Command").Value = command
+        End Try
+        Close(v)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsDialogAppliesFontAndColoursOnOK()
+        Dim v As TextViewerControl = ViewFile("c.txt", ShiftJis().GetBytes(Sample))
+        Dim config As Config = PluginApp.Plugins.FindPlugin("TextViewer").Config
+        Try
+            Press(v, Keys.Shift Or Keys.F1, Sub(f)
+                                                 Dim edit As Config = f.Controls.OfType(Of ConfigEditor2)().First().Config
+                                                 edit("View/Colors/Background").Value = "Black"
+                                                 edit("View/Fonts/Text").Value = "IPAGothic,12"
+                                                 f.AcceptButton.PerformClick()
+                                             End Sub)
+            Assert.Equal("IPAGothic", v.Font.Name)
+            Assert.Equal(12, v.Font.Size)
+            Assert.Equal(Color.Black.ToArgb(), App.Run(Function()
+                                                           Using bmp As New Bitmap(v.picTextViewer.Width, v.picTextViewer.Height)
+                                                               v.picTextViewer.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+                                                               Return bmp.GetPixel(bmp.Width - 5, bmp.Height - 5).ToArgb()
+                                                           End Using
+                                                       End Function))
+        Finally
+            config("View/Colors/Background").Value = "Window"
+            config("View/Fonts/Text").Value = "ＭＳ ゴシック,9"
+            config.Modified = False
+        End Try
+        Close(v)
+    End Sub
+
+    <Fact>
+    Public Sub RowsWrapAtTheColumnLengthWithWideCharactersTwoColumnsAndTabsToTheirStops()
+        Dim lines As String() = {
+            New String("a"c, 119) & "あ",
+            New String("あ"c, 60),
+            "ab" & vbTab & New String("c"c, 117),
+            "abcde" & vbTab & New String("c"c, 113)}
+        Dim v As TextViewerControl = ViewFile("w.txt", ShiftJis().GetBytes(String.Join(vbCrLf, lines)))
+        ' The character that passes column 120 starts the next row; a row that ends on column 120
+        ' leaves the line break to a row of its own.
+        Dim rows As String() = {
+            New String("a"c, 119), "あ" & vbCrLf,
+            New String("あ"c, 60), vbCrLf,
+            lines(2).Substring(0, 119), "c" & vbCrLf,
+            lines(3).Substring(0, 118), "c"}
+        For i As Integer = 0 To rows.Length - 1
+            Assert.Equal(rows(i), CopyRow(v, i))
+        Next
+        Close(v)
+    End Sub
+
+    <Fact>
+    Public Sub DetectionTiesGoToEucAndUtf16WithoutAMarkIsBigEndian()
+        App.Start()
+        Dim folder As String = App.MakeFolder()
+        Dim detect As Func(Of Byte(), CodePageValue) = Function(data)
+                                                           Dim file As String = Path.Combine(folder, "d.txt")
+                                                           IO.File.WriteAllBytes(file, data)
+                                                           Return New CodePageUtils(file, 10, 1024).CodePageValue
+                                                       End Function
+        ' Plain ASCII scores the same as Shift_JIS and EUC, with no two-byte characters.
+        Assert.Equal(CodePageValue.EUC, detect(Encoding.ASCII.GetBytes("Hello, world" & vbCrLf)))
+        ' EUC kana bytes read as Shift_JIS single-byte kana: the same score, fewer two-byte characters.
+        Assert.Equal(CodePageValue.EUC, detect(Encoding.GetEncoding(51932).GetBytes("あいうえおかきくけこ")))
+        Assert.Equal(CodePageValue.UNICODEBE, detect(Encoding.BigEndianUnicode.GetBytes("Hello, world" & vbCrLf)))
+        ' Only the first CodePageSize KB are scored.
+        Dim text As Byte() = Encoding.ASCII.GetBytes(New String("a"c, 10 * 1024))
+        Assert.Equal(CodePageValue.EUC, detect(text.Concat(Enumerable.Repeat(CByte(0), 1024)).ToArray()))
     End Sub
 End Class
