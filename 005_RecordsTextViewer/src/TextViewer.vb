@@ -445,6 +445,8 @@ Public Class TextViewer
 
         'コントロール初期化
         Me.BackColor = MyConfig("View/Colors/Background").GetColor
+        ' A loaded file is laid out again, in text mode and in the new font.
+        If _CodePageUtils IsNot Nothing Then CreateText()
 
         '画面更新
         Me.Refresh()

@@ -241,6 +241,7 @@ Public Class TextViewerTests
     Public Sub SettingsDialogAppliesFontAndColoursOnOK()
         Dim v As TextViewerControl = ViewFile("c.txt", ShiftJis().GetBytes(Sample))
         Dim config As Config = PluginApp.Plugins.FindPlugin("TextViewer").Config
+        Press(v, Keys.B)
         Try
             Press(v, Keys.Shift Or Keys.F1, Sub(f)
                                                  Dim edit As Config = f.Controls.OfType(Of ConfigEditor2)().First().Config
@@ -250,6 +251,9 @@ Public Class TextViewerTests
                                              End Sub)
             Assert.Equal("IPAGothic", v.Font.Name)
             Assert.Equal(12, v.Font.Size)
+            ' The hex dump gives way to the text again.
+            Assert.Equal("Text/Shift-Jis", Status(v))
+            Assert.Equal(Sample, v.Text)
             Assert.Equal(Color.Black.ToArgb(), App.Run(Function()
                                                            Using bmp As New Bitmap(v.picTextViewer.Width, v.picTextViewer.Height)
                                                                v.picTextViewer.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
