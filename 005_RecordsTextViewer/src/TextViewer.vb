@@ -445,6 +445,8 @@ Public Class TextViewer
 
         'コントロール初期化
         Me.BackColor = MyConfig("View/Colors/Background").GetColor
+        ' A loaded file is laid out again, in text mode and in the new font.
+        If _CodePageUtils IsNot Nothing Then CreateText()
 
         '画面更新
         Me.Refresh()
@@ -590,6 +592,8 @@ Public Class TextViewer
         Catch ex As Exception
             PluginMessage.Show(MyPlugin.GetMessage("UnknownError", ex.Message), MessageStyle.Warning, "", Nothing)
         End Try
+        ' Mono gives the focus back to no control when a dialog (search, not found, settings) closes.
+        If Not IsDisposed Then Focus()
         Return True
     End Function
 
