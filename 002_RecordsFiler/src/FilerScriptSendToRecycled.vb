@@ -37,7 +37,7 @@ Public Class FilerScriptSendToRecycled
                     My.Computer.FileSystem.DeleteDirectory(item.FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
                 End If
             Catch ex As Exception
-                Log.Print(ex.Message, System.Drawing.Color.Red, True)
+                Log.Error(ex.Message)
                 rtn = FilerThreadReturns.Warning
             End Try
             Me.Sleep(0)

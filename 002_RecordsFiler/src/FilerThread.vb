@@ -283,14 +283,14 @@ Public MustInherit Class FilerThread
 
     Public Sub Abort()
         _State = FilerThreadState.Abort
-        If _State <> FilerThreadState.UnRunnning Then
+        If State <> FilerThreadState.UnRunnning Then
             _Th.Abort()
         End If
     End Sub
 
     ''' <summary>
     ''' Cooperative checkpoint. Suspend logs once, then polls every 10 ms. Resume logs and
-    ''' returns to Running. Stop aborts the worker thread, which CallMain catches.
+    ''' returns to Running. Stop aborts the thread running the job, which CallMain catches.
     ''' </summary>
     Public Sub Sleep(ByVal milliseconds As Integer)
         If milliseconds > 0 Then System.Threading.Thread.Sleep(milliseconds)
@@ -303,7 +303,7 @@ Public MustInherit Class FilerThread
                 Case FilerThreadState.Runnning
                     Exit Do
                 Case FilerThreadState.Stop
-                    _Th.Abort()
+                    System.Threading.Thread.CurrentThread.Abort()
                 Case FilerThreadState.Suspend
                     System.Threading.Thread.Sleep(10)
                 Case FilerThreadState.Resume
