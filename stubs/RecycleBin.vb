@@ -39,7 +39,7 @@ Public Class RecycleBinFileSystem
         Dim infoFile As String = Path.Combine(info, name & ".trashinfo")
         Dim escaped As String = String.Join("/", Array.ConvertAll(full.Split("/"c), AddressOf Uri.EscapeDataString))
         IO.File.WriteAllText(infoFile, "[Trash Info]" & vbLf & "Path=" & escaped & vbLf & _
-                             "DeletionDate=" & Now.ToString("yyyy-MM-ddTHH:mm:ss") & vbLf)
+                             "DeletionDate=" & Now.ToString("s") & vbLf)
         Try
             If isDirectory Then
                 FileIO.FileSystem.MoveDirectory(full, Path.Combine(files, name))
