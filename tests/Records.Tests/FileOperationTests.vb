@@ -278,10 +278,12 @@ Public Class FileOperationTests
     ''' <summary>Waits for the copy of a.txt to ask about the conflict, and skips it after act.</summary>
     Private Shared Sub SkipConflict(ByVal act As Action)
         Dim form As Form = Nothing
-        While form Is Nothing
+        For i As Integer = 0 To 600
             Thread.Sleep(50)
             form = App.Run(Function() Application.OpenForms.OfType(Of frmCopyOption)().FirstOrDefault())
-        End While
+            If form IsNot Nothing Then Exit For
+        Next
+        Assert.NotNull(form)
         act()
         App.Run(Sub() Answer("rdoSkip", "btnOK")(form))
     End Sub
