@@ -145,4 +145,21 @@ Public Class ShellTests
         marked.Sort()
         Assert.Equal(New String() {"a.txt", "rec.sh"}, marked)
     End Sub
+    <Fact>
+    Public Sub OpenFollowsAShortcutMadeByCreateShortcutToItsTarget()
+        Dim folder As String = MakeFolder()
+        Dim target As String = Path.Combine(folder, "sub")
+        Directory.CreateDirectory(target)
+        App.Command("CreateShortcut(""" & target & """, """ & Path.Combine(folder, "sub.lnk") & """)")
+        Dim follow As Config = PluginApp.Config("Other/ExecuteShortCut")
+        follow.Value = True
+        Try
+            App.Command("Reload")
+            App.Command("SetCursorPosition(""sub.lnk"")")
+            FilerAccess.Press(Keys.Shift Or Keys.Enter)
+        Finally
+            follow.Value = False
+        End Try
+        Assert.Equal(target, App.Script.Current.Path)
+    End Sub
 End Class
