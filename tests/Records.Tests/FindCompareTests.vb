@@ -107,6 +107,17 @@ Public Class FindCompareTests
             Assert.Equal(1, line.Line)
         Next
         Assert.Equal("検索が終了しました。(4件)", LastLog("検索が終了しました"))
+
+        ' A hit's link opens the text viewer on its file at its line.
+        Dim viewer As PluginControl = App.Run(Function()
+                                                  Dim log As Log = FindLog(App.Script.Filer)
+                                                  log.SelectedIndex = log.Items.FindIndex(Function(h) h.HyperLink = Path.Combine(folder, "utf16.txt"))
+                                                  log.Execute()
+                                                  Return PluginApp.ActiveControl
+                                              End Function)
+        Assert.IsType(Of Records.TextViewer.TextViewer)(viewer)
+        Assert.Equal("utf16.txt", viewer.Title)
+        App.Run(Sub() PluginApp.Plugins.RemoveControl(viewer))
     End Sub
 
     <Fact>
