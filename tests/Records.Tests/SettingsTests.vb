@@ -262,3 +262,18 @@ Public Class KeyBindsDialogTests
         End Try
     End Sub
 End Class
+
+Public Class HelpTableTests
+    <Fact>
+    Public Sub CreateHelpDialogPutsTheChosenKeyTableOnTheClipboard()
+        App.Start()
+        App.Command("CreateHelpDialog", Sub(form)
+                                            Dim m As MessageForm = CType(form, MessageForm)
+                                            m.lsv1.Items(0).Selected = True
+                                            m.btn1.PerformClick()
+                                        End Sub)
+        Dim html As String = App.Run(Function() Clipboard.GetText())
+        Assert.StartsWith("    <h2>キーバインド一覧</h2>", html)
+        Assert.Contains("ReverseFile", html)
+    End Sub
+End Class
