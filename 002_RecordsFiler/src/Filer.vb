@@ -640,12 +640,12 @@ Public Partial Class Filer
 					For Each gdrive As DriveItem In MyVFS.DriveItems
 						Dim dai As DriveAssocInfo = New DriveAssocInfo(gdrive)
 						Dim tsib As ToolStripButton = New ToolStripButton
-						' A drive such as "C:\" goes by its letter; a mount point such as "/" has none
-						' and goes by its name.
-						Dim hasletter As Boolean = (gdrive.Name.IndexOf(":") = 1)
+						' A drive such as "C:\" goes by "C:"; a mount point such as "/" has no letter
+						' and goes by its root.
+						Dim drive As String = New PathValidator(gdrive.Name).Drive
 						With tsib
-							.Text = If(hasletter, gdrive.Letter, gdrive.Name)
-							.Tag = String.Format("ChangeDirectory(""{0}"")", If(hasletter, gdrive.Letter & ":", gdrive.Name))
+							.Text = drive.TrimEnd(":"c)
+							.Tag = String.Format("ChangeDirectory(""{0}"")", drive)
 							.Image = dai.SmallIcon
 							.DisplayStyle = ToolStripItemDisplayStyle.ImageAndText
 						End With

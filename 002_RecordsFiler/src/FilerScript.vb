@@ -1430,9 +1430,9 @@ Public Class FilerScript
           free = GetSizeText(di.TotalFreeSpace)
           total = GetSizeText(di.TotalSize)
         End If
-        ' A mount point such as "/" keeps its name, as it has no drive letter.
+        ' "C:\" is listed as "C:"; a mount point such as "/" has no letter and keeps its root.
         items.Add(New Windows.Forms.ListViewItem( _
-                  New String() {If(di.Name.IndexOf(":") = 1, ChompSep(di.Name), di.Name), _
+                  New String() {New PathValidator(di.Name).Drive, _
                                 di.VolumeLabel, _
                                 di.DriveItemTypeText, _
                                 free, _
