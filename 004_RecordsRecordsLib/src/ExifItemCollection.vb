@@ -14,11 +14,28 @@ Public Class ExifItemCollection
     Public Sub New(ByVal items() As PropertyItem)
         Dim i As Integer = 0
         Dim newItem As ExifItem
+        ' Windows GDI+ hands the values low byte first, Mono's System.Drawing in the file's own
+        ' byte order. Orientation and ResolutionUnit are below 256, so a first byte of 0 in the
+        ' first of them marks a big-endian ("MM") block, whose fields are turned around below.
+        Dim bigEndian As Boolean = False
+        For Each p As PropertyItem In items
+            If (p.Id = 274 Or p.Id = 296) And p.Type = 3 Then
+                bigEndian = p.Value(0) = 0 And p.Value(1) <> 0
+                Exit For
+            End If
+        Next
         For Each p As PropertyItem In items
             newItem = New ExifItem
             newItem.TagNo = p.Id
             newItem.Type = p.Type
             i = 0
+            ' Shorts are two bytes, longs and each half of a rational four.
+            Dim size As Integer = If(p.Type = 3 Or p.Type = 8, 2, If(p.Type = 4 Or p.Type = 5 Or p.Type = 9 Or p.Type = 10, 4, 0))
+            If bigEndian And size > 0 Then
+                For j As Integer = 0 To p.Len - size Step size
+                    Array.Reverse(p.Value, j, size)
+                Next
+            End If
             ' Type codes are the TIFF/Exif field types: 1 byte, 2 ASCII, 3 short, 4 long, 5
             ' rational, 6 signed byte, 8 signed short, 9 signed long, 10 signed rational.
             Select Case p.Type
@@ -35,8 +52,7 @@ Public Class ExifItemCollection
                 data = data.Trim(vbNullChar)
                 newItem.Value(0) = data
             Case 3
-                ' Values are little-endian, low byte first. Example: bytes 0x34 0x12 give
-                ' 0x1234.
+                ' Values are read low byte first. Example: bytes 0x34 0x12 give 0x1234.
                 ReDim newItem.Value(p.Len / 2 - 1)
                 Do While i < newItem.Value.Length
                     Dim ushortvalue As UInt16 = CType(CType(p.Value(i * 2 + 1), UInt16) << 8 Or p.Value(i * 2), UInt16)

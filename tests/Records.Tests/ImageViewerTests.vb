@@ -29,7 +29,7 @@ Public Class ImageViewerTests
     ''' Writes a 16 x 8 JPEG, red in its top-left quarter, with the EXIF block a camera writes:
     ''' Make and Orientation. (Mono's System.Drawing keeps no property items when it saves.)
     ''' </summary>
-    Private Shared Sub MakeExifJpeg(ByVal file As String, ByVal orientation As Byte)
+    Private Shared Sub MakeExifJpeg(ByVal file As String, ByVal orientation As Byte, Optional ByVal bigEndian As Boolean = False)
         Dim jpeg As New MemoryStream
         Using b As New Bitmap(16, 8)
             Using g As Graphics = Graphics.FromImage(b)
@@ -43,6 +43,14 @@ Public Class ImageViewerTests
         Dim exif As Byte() = {&H45, &H78, &H69, &H66, 0, 0, &H49, &H49, &H2A, 0, 8, 0, 0, 0, 2, 0,
             &HF, 1, 2, 0, 6, 0, 0, 0, 38, 0, 0, 0, &H12, 1, 3, 0, 1, 0, 0, 0, orientation, 0, 0, 0,
             0, 0, 0, 0, &H4D, &H61, &H6B, &H65, &H72, 0}
+        If bigEndian Then
+            ' The same block in big-endian ("MM") order: the bytes of each field turned around.
+            exif(6) = &H4D : exif(7) = &H4D
+            Dim fields As Integer() = {8, 2, 10, 4, 14, 2, 16, 2, 18, 2, 20, 4, 24, 4, 28, 2, 30, 2, 32, 4, 36, 2}
+            For i As Integer = 0 To fields.Length - 1 Step 2
+                Array.Reverse(exif, fields(i), fields(i + 1))
+            Next
+        End If
         Dim data As Byte() = jpeg.ToArray()
         Using f As FileStream = IO.File.Create(file)
             f.Write(data, 0, 2)
@@ -378,6 +386,26 @@ Public Class ImageViewerTests
             Assert.Equal(0, white(text()))
         Finally
             Config("Exif/Switch/Make").Value = True
+            Close(v)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BigEndianExifIsTurnedAndReadAsTheLittleEndianOne()
+        Dim folder As String = App.MakeFolder()
+        MakeExifJpeg(Path.Combine(folder, "ii.jpg"), 6)
+        MakeExifJpeg(Path.Combine(folder, "mm.jpg"), 6, True)
+        Dim field As FieldInfo = GetType(Viewer).GetField("_ExifItems", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim items = Function(x As Viewer) String.Join(" ", CType(field.GetValue(x), ExifItemCollection).Select(Function(e) e.TagName & "=" & String.Join(",", e.Value)))
+        Dim v As Viewer = Open(folder, "ii.jpg")
+        Try
+            Dim ii As String = items(v)
+            Assert.Contains("Orientation=6", ii)
+            Key(v, Keys.Space)
+            Assert.Equal("mm.jpg", App.Run(Function() v.Title))
+            Assert.Equal(New Size(8, 16), Shown(v).Size)
+            Assert.Equal(ii, items(v))
+        Finally
             Close(v)
         End Try
     End Sub
