@@ -132,7 +132,7 @@ Public Class frmCopyOption
             If _All Then Exit Sub
             Try
                 If (txtNewFileName.Text = _Item.FileName) Then
-                    PluginMessage.Show(MyPlugin.GetMessage("SameFileName"), MessageStyle.Error, "", Nothing)
+                    PluginMessage.Show(MyPlugin.GetMessage("SameFileName", _Item.FileName), MessageStyle.Error, "", Nothing)
                     Exit Sub
                 End If
                 ' The caller receives the new name through Item. Any exception from this

@@ -324,14 +324,20 @@ Public Class frmFindFile
         If value.EndsWith("MB") Then
             If Long.TryParse(value.Substring(0, value.Length - 2), buf) Then
                 buf = buf * 1024 * 1024
+            Else
+                buf = -1
             End If
         ElseIf value.EndsWith("GB") Then
             If Long.TryParse(value.Substring(0, value.Length - 2), buf) Then
                 buf = buf * 1024 * 1024 * 1024
+            Else
+                buf = -1
             End If
         ElseIf value.Length > 0 Then
             If Long.TryParse(value, buf) Then
                 buf = buf * 1024
+            Else
+                buf = -1
             End If
         Else
             buf = 0

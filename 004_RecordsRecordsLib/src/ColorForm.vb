@@ -124,9 +124,9 @@ Public Class ColorForm
         ' CreateHSV resets _UpdateMode to False, so no text box may be written after this point in
         ' the method.
         CreateHSV()
-        ' Repaints the form and its picture boxes. txtRGB is not rewritten, so the user's typing
-        ' stays as it is.
-        Me.Refresh()
+        ' Repaints the picture boxes, which Mono's Form.Refresh leaves alone inside the tab
+        ' pages. txtRGB is not rewritten, so the user's typing stays as it is.
+        RefreshColor()
         _ColorName = ""
         ' Rebuilt from the channels so the result is opaque; FromArgb of the parsed value has
         ' alpha 0.

@@ -136,6 +136,25 @@ Public Class FileOperationTests
     End Sub
 
     <Fact>
+    Public Sub CopyConflictRenameToTheSameNameSaysSoAndKeepsTheDialog()
+        Make(_Dst, "r.txt")
+        Make(_Src, "r.txt")
+        App.Command("SelectMask(""R.TXT"")")
+        Dim message As String = Nothing
+        RunTask("Copy", Sub(form)
+                            If TypeOf form Is MessageForm Then
+                                message = CType(form, MessageForm).Message
+                                form.Close()
+                            Else
+                                ' Answered later, so that this loop is free to answer the message.
+                                form.BeginInvoke(Answer("rdoRename", "txtNewFileName=r.txt", "btnOK", "rdoSkip", "btnOK"), form)
+                            End If
+                        End Sub)
+        Assert.Equal("同じ名前のファイルがあります。r.txt", message)
+        Assert.Equal({"r.txt"}, Names(_Dst))
+    End Sub
+
+    <Fact>
     Public Sub NoveMovesTheMarkedItemsAfterAsking()
         Make(_Src, "a.txt", "sub/c.txt")
         App.Command("SelectMask(""A.TXT,SUB"")")

@@ -121,6 +121,29 @@ Public Class FindCompareTests
     End Sub
 
     <Fact>
+    Public Sub FindFileDialogRefusesASizeThatIsNoNumber()
+        ShowFiles("a.txt", "a")
+        Dim message As String = Nothing
+        Dim stayed As Boolean = False
+        ' Closing the dialog that stayed open cancels the command.
+        Dim ex As Exception = Record.Exception(
+            Sub() App.Command("FindFileDialog", Sub(form)
+                                                    If TypeOf form Is MessageForm Then
+                                                        message = CType(form, MessageForm).Message
+                                                        form.Close()
+                                                        Return
+                                                    End If
+                                                    Find(Of TextBox)(form, "txtFromSize").Text = "abc"
+                                                    Find(Of Button)(form, "btnSearch").PerformClick()
+                                                    stayed = form.Visible
+                                                    form.Close()
+                                                End Sub))
+        Assert.Equal("サイズが正しくありません。", message)
+        Assert.True(stayed)
+        Assert.IsType(Of PluginCancelException)(ex.InnerException)
+    End Sub
+
+    <Fact>
     Public Sub FindFileCommandConvertsEachKeywordAndKeepsThemWhenNotIgnoring()
         ShowFiles("lower.txt", "hello", "upper.txt", "HELLO", "other.txt", "bye")
 
