@@ -316,7 +316,7 @@ Partial Public Class frmMain
             Case PluginApp.VisualStyles.XP, PluginApp.VisualStyles.Standard
                 Return
             Case PluginApp.VisualStyles.VistaGlass, PluginApp.VisualStyles.VistaNonGlass
-                PluginApp.Utils.DrawVistaRectangele(gr, New Rectangle(0, 0, mnuMain.Width, mnuMain.Height - 1), PluginUtils.DVRType.ToolBar, PluginUtils.DVRBorder.ToolBarBottom, 0)
+                PluginApp.Utils.DrawVistaRectangele(gr, New Rectangle(0, 0, tlsMain.Width, tlsMain.Height - 1), PluginUtils.DVRType.ToolBar, PluginUtils.DVRBorder.ToolBarBottom, 0)
         End Select
     End Sub
 
@@ -370,6 +370,7 @@ Partial Public Class frmMain
             If tabMain.SelectedTab Is p AndAlso tabMain.TabCount > 1 Then tabMain.SelectedIndex = If(tabMain.SelectedIndex = 0, 1, 0)
             tabMain.TabPages.Remove(p)
             p.Controls.Remove(ctrl)
+            p.Dispose()
         End If
         ' Detach the title handler so a closed control no longer changes any tab caption.
         RemoveHandler ctrl.TitleChange, AddressOf PluginEvent_TitleChange
@@ -532,9 +533,9 @@ Partial Public Class frmMain
         End If
 
         ' ステータスバー
+        ' The status bar is always cleared, then filled from the active control if one exists.
+        stsMain.Items.Clear()
         If PluginApp.ActiveControl IsNot Nothing Then
-            ' The status bar is cleared only when an active control exists.
-            stsMain.Items.Clear()
             For Each tsi In PluginApp.ActiveControl.StatusItems
                 stsMain.Items.Add(tsi)
             Next
