@@ -64,8 +64,9 @@ Public Class BackgroundDirectoryReader
   End Sub
 
   Public Sub Abort()
-    If _Th IsNot Nothing AndAlso _Th.ThreadState = System.Threading.ThreadState.Running Then
+    If _Th IsNot Nothing AndAlso _Th.IsAlive Then
       _Th.Abort()
+      _Th.Join()
     End If
     _Busy = False
     _Items = Nothing
@@ -81,6 +82,7 @@ Public Class BackgroundDirectoryReader
       RaiseEvent CompleateRead()
     Finally
       _Items = Nothing
+      _Busy = False
     End Try
   End Sub
 #End Region

@@ -178,6 +178,22 @@ Public Class ListingTests
                               End Sub)
         Assert.Equal(1, seen)
         Assert.Equal(Path.GetDirectoryName(gone), App.Script.Current.Path)
+
+        ' The watcher's background read finds a folder gone too, and the pane goes on watching the
+        ' folder it falls back to.
+        gone = Path.Combine(FilerAccess.MakeFolder("gone/"), "gone")
+        FilerAccess.Open(gone)
+        File.WriteAllText(Path.Combine(gone, "x.txt"), "")
+        Assert.True(FilerAccess.WaitFor(Function() App.Script.Current.Items.Exists(Function(i) i.FileName = "x.txt")))
+        Directory.Delete(gone, True)
+        Assert.True(FilerAccess.WaitFor(Function()
+                                            Dim shown As Form = Application.OpenForms.OfType(Of MessageForm)().FirstOrDefault(Function(f) f.Visible)
+                                            If shown IsNot Nothing Then shown.Close()
+                                            Return shown IsNot Nothing
+                                        End Function))
+        Assert.True(FilerAccess.WaitFor(Function() App.Script.Current.Path = Path.GetDirectoryName(gone)))
+        File.WriteAllText(Path.Combine(Path.GetDirectoryName(gone), "new.txt"), "")
+        Assert.True(FilerAccess.WaitFor(Function() App.Script.Current.Items.Exists(Function(i) i.FileName = "new.txt")))
     End Sub
 End Class
 
