@@ -82,6 +82,7 @@ Module ContextMenuModule
         nParseEaten = 1
         uCFlag = 0
         pidlFParent = Nothing
+        Try
         APISH.SHGetDesktopFolder(psfFParent) ' get the desktop folder
         psfFParent.ParseDisplayName(hwnd, _
                                     IntPtr.Zero, _
@@ -99,6 +100,7 @@ Module ContextMenuModule
         nParseEaten = 1
         uCFlag = 0
 
+        If psfFolder IsNot Nothing Then
         psfFolder.ParseDisplayName(hwnd, _
                                    IntPtr.Zero, _
                                    strFile, _
@@ -113,8 +115,9 @@ Module ContextMenuModule
                                 IID.IID_IContextMenu, _
                                 CFlag, _
                                 ppv)
+        End If
 
-        pcm = Marshal.GetObjectForIUnknown(ppv)
+        If ppv <> IntPtr.Zero Then pcm = Marshal.GetObjectForIUnknown(ppv)
 
         If Not (IsNothing(pcm)) Then
             Const ID_SHELLMENUMIN As Integer = 1
@@ -167,9 +170,18 @@ Module ContextMenuModule
                 pcm2.InvokeCommand(info)
             End If
             APIWindow.DestroyMenu(hPopup)
+            hPopup = IntPtr.Zero
         Else
             Return 0
         End If
+        Finally
+            If hPopup <> IntPtr.Zero Then APIWindow.DestroyMenu(hPopup)
+            If pidlFolder <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidlFolder)
+            If pidlFParent <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidlFParent)
+            If pcm IsNot Nothing Then Marshal.ReleaseComObject(pcm)
+            If psfFolder IsNot Nothing Then Marshal.ReleaseComObject(psfFolder)
+            If psfFParent IsNot Nothing Then Marshal.ReleaseComObject(psfFParent)
+        End Try
         Return nResult
     End Function
 
@@ -270,6 +282,8 @@ Module ContextMenuModule
                                        IID.IID_IContextMenu2, _
                                        ppContextMenu2)
                 pcm2 = System.Runtime.InteropServices.Marshal.GetObjectForIUnknown(ppContextMenu2)
+                Marshal.Release(ppContextMenu2)
+                Marshal.Release(ppInterfaceObjPtr)
 
                 ' The count before and after insertion gives the number added. For example, 5
                 ' items before and 25 after returns 20.
@@ -338,6 +352,12 @@ Module ContextMenuModule
         Finally
             ' pcm2 is not released here because _icm2 still refers to it for message
             ' forwarding.
+            If ppv <> IntPtr.Zero Then Marshal.Release(ppv)
+            For Each pidl As IntPtr In pidlList
+                If pidl <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidl)
+            Next
+            If pidlFolder <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidlFolder)
+            If pidlFParent <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidlFParent)
             If pcm IsNot Nothing Then Marshal.ReleaseComObject(pcm)
             If psfFParent IsNot Nothing Then Marshal.ReleaseComObject(psfFParent)
             If psfFolder IsNot Nothing Then Marshal.ReleaseComObject(psfFolder)
@@ -437,9 +457,12 @@ Retry:
             Marshal.QueryInterface(ppInterfaceObjPtr, _
                                    IID.IID_IShellIconOverlay, _
                                    ppv)
+            Marshal.Release(ppInterfaceObjPtr)
+            If pidlFParent <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidlFParent)
 
             If ppv <> IntPtr.Zero Then
                 psioFolder = Marshal.GetObjectForIUnknown(ppv)
+                Marshal.Release(ppv)
                 Dim nIndex As Integer = 0
 
                 Dim hr3 As Integer = psioFolder.GetOverlayIconIndex(pidlFolder, nIndex)
@@ -461,6 +484,7 @@ Retry:
                     End If
                 End If
             End If
+            If pidlFolder <> IntPtr.Zero Then Marshal.FreeCoTaskMem(pidlFolder)
         Catch e As Exception
         Finally
             If hIcon <> IntPtr.Zero Then APIGraphic.DestroyIcon(hIcon)
@@ -572,11 +596,16 @@ Retry:
                         End If
                     End If
                 Else
-                    Result = peiIcon.Extract(path, _
-                                             0, _
+                    Result = peiIcon.GetIconLocation(GIL.IN_FORSHELL, _
+                                                     szIcon, _
+                                                     260, _
+                                                     iIndex, _
+                                                     uFlags)
+                    If Result = 0 Then Result = peiIcon.Extract(szIcon.ToString(), _
+                                             iIndex, _
                                              hIconLarge, _
                                              IntPtr.Zero, _
-                                             &H200010)
+                                             &H100020)
                     If Result = 0 And hIconLarge <> IntPtr.Zero Then
                         Dim ico As Icon
                         ico = System.Drawing.Icon.FromHandle(hIconLarge)
