@@ -57,6 +57,8 @@ Public Class DriveInfo
 
         e.Graphics.DrawLine(light, 0, Height - 2, Width - 1, Height - 2)
         e.Graphics.DrawLine(light, Width - 1, 0, Width - 1, Height - 2)
+        dark.Dispose()
+        light.Dispose()
       Case PluginApp.VisualStyles.Flat
         textColor = Color.Black
         g.Clear(PluginApp.Colors.Control)
@@ -64,6 +66,7 @@ Public Class DriveInfo
         Dim dark As New Pen(PluginApp.Colors.ControlDark)
 
         e.Graphics.DrawRectangle(dark, 0, 0, Width - 1, Height - 1)
+        dark.Dispose()
       Case PluginApp.VisualStyles.LunaBlue
         textColor = Color.White
         PluginApp.Utils.DrawVistaRectangele(g, New Rectangle(0, 0, Width, Height), PluginUtils.DVRType.Explorer, PluginUtils.DVRBorder.SingleOutLine + PluginUtils.DVRBorder.MouseOver + PluginUtils.DVRBorder.MouseDown, 0)
@@ -83,6 +86,8 @@ Public Class DriveInfo
     sfr.Alignment = StringAlignment.Far
     sfr.LineAlignment = StringAlignment.Center
 
+    Dim textBrush As New SolidBrush(textColor)
+
     ' Centres the text vertically; with Height 24 and FontHeight 12, y is 6.
     Dim y As Integer = CInt((Height - FontHeight) / 2)
     Dim x As Integer = Width
@@ -93,9 +98,9 @@ Public Class DriveInfo
     ' the whole control.
     If Width > 250 Then
       rect.X = rect.X - 112
-      g.DrawString(_FreeText, Font, New SolidBrush(textColor), rect, sfr)
+      g.DrawString(_FreeText, Font, textBrush, rect, sfr)
       rect.X = rect.X - 112
-      g.DrawString(_UseText, Font, New SolidBrush(textColor), rect, sfr)
+      g.DrawString(_UseText, Font, textBrush, rect, sfr)
     End If
 
     ' The label fills from x 4 to 4 pixels short of the leftmost column; with Width 293 that is 61
@@ -103,7 +108,10 @@ Public Class DriveInfo
     x = rect.X
     rect.X = 4
     rect.Width = x - 8
-    g.DrawString(_Label, Font, New SolidBrush(textColor), rect, sfl)
+    g.DrawString(_Label, Font, textBrush, rect, sfl)
+    textBrush.Dispose()
+    sfl.Dispose()
+    sfr.Dispose()
   End Sub
 
   ''' <summary>
