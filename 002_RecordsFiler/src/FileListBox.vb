@@ -1588,6 +1588,7 @@ Public Class FileListBox
                 End If
             Next
             vscFileList.Maximum = Items.Count - 1
+            Me.SelectedIndex = _SelectedIndex
 
         End SyncLock
         _FileReload = True
@@ -1681,9 +1682,11 @@ Public Class FileListBox
 
                 End If
             Catch ex As Exception
-
+                PluginMessage.Show(ex.Message, MessageStyle.Information)
+                col = New FileItemCollection()
+                col.DirectoryName = _Path
             End Try
-            ' col stays Nothing when the directory does not exist or the read threw. The user is
+            ' col stays Nothing when the directory does not exist. The user is
             ' told, and the read is retried with the path that FindLiveDirectory returns.
             If col Is Nothing Then
                 PluginMessage.Show(Common.MyPlugin.GetMessage("DirectoryNotFound"), MessageStyle.Information)
@@ -1705,7 +1708,7 @@ Public Class FileListBox
             If Not col Is Nothing Then
                 _Items = col
                 ' Filters are applied before sorting. The cursor, anchor and scroll position are
-                ' then reset to the top. The scrollbar range is set only for a non-empty list.
+                ' then reset to the top. For an empty list the scrollbar range is reset to 0.
                 SubmitPashMask()
                 Sort(_SortType, _SortReverse)
                 Me.SelectedIndex = 0
@@ -1715,6 +1718,11 @@ Public Class FileListBox
                     vscFileList.Minimum = 0
                     vscFileList.Maximum = _Items.Count - 1
                     vscFileList.Value = 0
+                Else
+                    vscFileList.Minimum = 0
+                    vscFileList.Maximum = 0
+                    vscFileList.Value = 0
+                    Me.SelectedIndex = 0
                 End If
             End If
 
@@ -1820,7 +1828,9 @@ Public Class FileListBox
                         Case "StripePants"
                             If i Mod 2 = 1 Then
 
-                                g.FillRectangle(New SolidBrush(_CLBG2), cx, cy, Me.ClientSize.Width, rowHeight)
+                                Using bgbrush As New SolidBrush(_CLBG2)
+                                    g.FillRectangle(bgbrush, cx, cy, Me.ClientSize.Width, rowHeight)
+                                End Using
                             End If
                     End Select
                 Else
@@ -1839,7 +1849,9 @@ Public Class FileListBox
                     Else
                         cl = _CLSL
                         cb = _CLSLBG
-                        g.FillRectangle(New SolidBrush(cb), cx, cy, Me.ClientSize.Width, rowHeight)
+                        Using slbrush As New SolidBrush(cb)
+                            g.FillRectangle(slbrush, cx, cy, Me.ClientSize.Width, rowHeight)
+                        End Using
 
                     End If
                 End If
@@ -2005,9 +2017,13 @@ Public Class FileListBox
                     Else
                         Select Case c.Align
                             Case HorizontalAlignment.Left
-                                g.DrawString(s, Me.Font, New SolidBrush(cl), r, format)
+                                Using textbrush As New SolidBrush(cl)
+                                    g.DrawString(s, Me.Font, textbrush, r, format)
+                                End Using
                             Case HorizontalAlignment.Right
-                                g.DrawString(s, Me.Font, New SolidBrush(cl), r, rigthformat)
+                                Using textbrush As New SolidBrush(cl)
+                                    g.DrawString(s, Me.Font, textbrush, r, rigthformat)
+                                End Using
                         End Select
                     End If
 
@@ -2017,7 +2033,9 @@ Public Class FileListBox
                     If c.Style <> FileListColumnStyle.Icon AndAlso i = _SelectedIndex And _CursorVisible = True Then
                         Dim cy2 As Integer = cy + TextPositionY
 
-                        g.DrawLine(New Drawing.Pen(_CLCursor, 1), cx, cy2, cx + c.Width - 1, cy2)
+                        Using cursorpen As New Drawing.Pen(_CLCursor, 1)
+                            g.DrawLine(cursorpen, cx, cy2, cx + c.Width - 1, cy2)
+                        End Using
                     End If
 
                     cx += c.Width
@@ -2030,6 +2048,8 @@ Public Class FileListBox
             cy += rowHeight
             cou += 1
         End While
+        format.Dispose()
+        rigthformat.Dispose()
 
     End Sub
 
@@ -2097,42 +2117,66 @@ Public Class FileListBox
 
             Select Case PluginApp.VisualStyle
                 Case PluginApp.VisualStyles.Classic
-                    g.FillRectangle(New SolidBrush(PluginApp.Colors.Control), rect)
+                    Using headerBrush As New SolidBrush(PluginApp.Colors.Control)
+                        g.FillRectangle(headerBrush, rect)
+                    End Using
 
-                    g.DrawLine(New Pen(PluginApp.Colors.ControlLightLight), blankrect.Left, blankrect.Top, blankrect.Right - 1, blankrect.Top)
-                    g.DrawLine(New Pen(PluginApp.Colors.ControlDark), crect.Left, crect.Bottom - 1, blankrect.Right - 1, crect.Bottom - 1)
-                    g.DrawLine(New Pen(PluginApp.Colors.ControlDarkDark), blankrect.Left, blankrect.Bottom - 1, blankrect.Right - 1, blankrect.Bottom - 1)
+                    Using headerPen As New Pen(PluginApp.Colors.ControlLightLight)
+                        g.DrawLine(headerPen, blankrect.Left, blankrect.Top, blankrect.Right - 1, blankrect.Top)
+                    End Using
+                    Using headerPen As New Pen(PluginApp.Colors.ControlDark)
+                        g.DrawLine(headerPen, crect.Left, crect.Bottom - 1, blankrect.Right - 1, crect.Bottom - 1)
+                    End Using
+                    Using headerPen As New Pen(PluginApp.Colors.ControlDarkDark)
+                        g.DrawLine(headerPen, blankrect.Left, blankrect.Bottom - 1, blankrect.Right - 1, blankrect.Bottom - 1)
+                    End Using
 
-                    g.DrawLine(New Pen(PluginApp.Colors.ControlLightLight), blankrect.Left, blankrect.Top, blankrect.Left, crect.Bottom - 1)
+                    Using headerPen As New Pen(PluginApp.Colors.ControlLightLight)
+                        g.DrawLine(headerPen, blankrect.Left, blankrect.Top, blankrect.Left, crect.Bottom - 1)
+                    End Using
                     If Not HaveBlank Then
-                        g.DrawLine(New Pen(PluginApp.Colors.ControlDark), crect.Right - 1, crect.Top, crect.Right - 1, crect.Bottom - 1)
-                        g.DrawLine(New Pen(PluginApp.Colors.Black), blankrect.Right - 1, blankrect.Top, blankrect.Right - 1, blankrect.Bottom - 1)
+                        Using headerPen As New Pen(PluginApp.Colors.ControlDark)
+                            g.DrawLine(headerPen, crect.Right - 1, crect.Top, crect.Right - 1, crect.Bottom - 1)
+                        End Using
+                        Using headerPen As New Pen(PluginApp.Colors.Black)
+                            g.DrawLine(headerPen, blankrect.Right - 1, blankrect.Top, blankrect.Right - 1, blankrect.Bottom - 1)
+                        End Using
                     End If
                 Case PluginApp.VisualStyles.ClassicXP
                     Dim cs As Color
                     Dim ce As Color
 
                     If _HoverColumn < 0 Or _HoverColumn <> .Index Then
-                        g.FillRectangle(New SolidBrush(PluginApp.Colors.Control), rect)
+                        Using headerBrush As New SolidBrush(PluginApp.Colors.Control)
+                            g.FillRectangle(headerBrush, rect)
+                        End Using
                         cs = PluginApp.Colors.Control
                         ce = PluginApp.Colors.ControlDark
                     Else
                         If _MouseEvent <> _Events.HeaderClick Then
-                            g.FillRectangle(New SolidBrush(PluginApp.Colors.ControlLightLight), rect)
+                            Using headerBrush As New SolidBrush(PluginApp.Colors.ControlLightLight)
+                                g.FillRectangle(headerBrush, rect)
+                            End Using
                             cs = PluginApp.Colors.Khaki
                             ce = PluginApp.Colors.Orange
                         Else
-                            g.FillRectangle(New SolidBrush(PluginApp.Colors.ControlDark), rect)
+                            Using headerBrush As New SolidBrush(PluginApp.Colors.ControlDark)
+                                g.FillRectangle(headerBrush, rect)
+                            End Using
                             cs = PluginApp.Colors.ControlDark
                             ce = PluginApp.Colors.ControlDarkDark
                         End If
                     End If
 
                     If .Left > 0 Then
-                        g.DrawLine(New Pen(PluginApp.Colors.ControlLightLight), blankrect.Left, blankrect.Top + 3, blankrect.Left, blankrect.Bottom - 3)
+                        Using headerPen As New Pen(PluginApp.Colors.ControlLightLight)
+                            g.DrawLine(headerPen, blankrect.Left, blankrect.Top + 3, blankrect.Left, blankrect.Bottom - 3)
+                        End Using
                     End If
                     If Not HaveBlank Then
-                        g.DrawLine(New Pen(PluginApp.Colors.ControlDark), blankrect.Right - 1, blankrect.Top + 3, blankrect.Right - 1, blankrect.Bottom - 3)
+                        Using headerPen As New Pen(PluginApp.Colors.ControlDark)
+                            g.DrawLine(headerPen, blankrect.Right - 1, blankrect.Top + 3, blankrect.Right - 1, blankrect.Bottom - 3)
+                        End Using
                     End If
 
                     g.SmoothingMode = Drawing.Drawing2D.SmoothingMode.HighQuality
@@ -2175,7 +2219,9 @@ Public Class FileListBox
             End If
             Dim texts As System.Drawing.SizeF = g.MeasureString(.Text, Me.Font, New Point(0, 0), Drawing.StringFormat.GenericTypographic)
 
-            g.DrawString(c.Text, Me.Font, New SolidBrush(PluginApp.Colors.WindowText), .Left + 4 + offset, 4 + offset, Drawing.StringFormat.GenericTypographic)
+            Using headerBrush As New SolidBrush(PluginApp.Colors.WindowText)
+                g.DrawString(c.Text, Me.Font, headerBrush, .Left + 4 + offset, 4 + offset, Drawing.StringFormat.GenericTypographic)
+            End Using
 
             ' The arrow sits right of the caption. It points up for ascending order and down when
             ' _SortReverse is set.
