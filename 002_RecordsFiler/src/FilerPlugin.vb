@@ -728,7 +728,7 @@ Public Class FilerPlugin
                 End With
                 With .AddCategory("RegisteredFile", "@FirstItemValue", "")
                     .Add("Type", "種類", "イメージ")
-                    .Add("FileName", "ファイル名", "*.bmp,*.gif,*.png,*.jpg,*.jpeg,*.tiff,*.ico")
+                    .Add("FileName", "ファイル名", "*.bmp,*.gif,*.png,*.jpg,*.jpeg,*.tif,*.tiff,*.ico")
                     cfgKeyBinds = .AddCategory("KeyBinds", "キー設定", "")
                     cfgKeyBinds.List = True
                     cfgKeyBinds.AllowAdd = True
