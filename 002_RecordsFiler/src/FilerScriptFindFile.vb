@@ -248,6 +248,7 @@ Public Class FilerScriptFindFile
                         Return FilerThreadReturns.Error
                     Catch ex As Exception
                         Me.Log.Error(Me.GetMessage("FindError", item.FullName, ex.Message).Text)
+                        filesif = False
                     End Try
                 Else
                     ' Without keywords each passing item is counted here. With keywords,
@@ -413,6 +414,8 @@ Public Class FilerScriptFindFile
         Catch ex As System.Threading.ThreadAbortException
             ' An abort passes on instead of being logged as a read error.
             Throw ex
+        Catch ae As ArgumentException
+            Throw
         Catch ex As Exception
             ' Any other error ends the scan of this file. Lines already logged stay, and the
             ' result so far is returned.

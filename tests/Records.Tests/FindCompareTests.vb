@@ -177,6 +177,10 @@ Public Class FindCompareTests
         Assert.Equal("both.txt", Names("FindFile(""*"", ""alpha beta"", 0, False, 3)"))
         Assert.Equal("both.txt", Names("FindFile(""*"", ""alpha?beta"", 1, False, 0)"))
         Assert.Equal("lines.txt", Names("FindFile(""*"", ""^alpha$ be.a"", 2, False, 1)"))
+        ' A pattern that is no regular expression ends the search at the first file it is tried on.
+        App.Command("ClearLog")
+        Assert.Equal("", Names("FindFile(""*"", ""("", 2)"))
+        Assert.Single(LogItems().FindAll(Function(h) h.Value.Contains("を検索出来ませんでした")))
     End Sub
 
     ''' <summary>
