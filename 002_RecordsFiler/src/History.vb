@@ -47,8 +47,10 @@ Public Class HistoryItemCollection
     ''' Raises AddedLog as well, so views listening for additions also refresh after clearing.
     ''' </summary>
     Public Overloads Sub Clear()
-        MyBase.Clear()
-        RaiseEvent AddedLog()
+        SyncLock _lock
+            MyBase.Clear()
+            RaiseEvent AddedLog()
+        End SyncLock
     End Sub
 
     Public Overloads Sub Add(ByVal item As HistoryItem)
