@@ -73,6 +73,7 @@ Public Class IconCache
                 _Items.RemoveAt(index)
                 _Items.Add(backitem)
             Else
+                i.Release()
                 _Items.RemoveAt(index)
             End If
         End If
