@@ -38,11 +38,13 @@ Public Class IconLoader
     End Sub
 
     Public Function InItem(ByVal item As FileItem) As Boolean
-        For Each i As IconLoaderItem In _Items
-            If item.FullName = i.FileItem.FullName Then
-                Return True
-            End If
-        Next
+        SyncLock MyIconLoaderLock
+            For Each i As IconLoaderItem In _Items
+                If item.FullName = i.FileItem.FullName Then
+                    Return True
+                End If
+            Next
+        End SyncLock
         Return False
     End Function
 
@@ -51,7 +53,9 @@ Public Class IconLoader
     ''' nothing for them.
     ''' </summary>
     Public Sub AddItem(ByVal item As FileItem, ByVal type As Integer)
-        _Items.Add(New IconLoaderItem(item, type))
+        SyncLock MyIconLoaderLock
+            _Items.Add(New IconLoaderItem(item, type))
+        End SyncLock
     End Sub
 
     ''' <summary>
