@@ -172,9 +172,13 @@ Public Class Log
                     e.Graphics.DrawLine(penDark, 0, 0, 0, Me.Height - 1)
                     e.Graphics.DrawLine(penLight, 0, Me.Height - 1, Me.Width - 1, Me.Height - 1)
                     e.Graphics.DrawLine(penLight, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
+                    penDark.Dispose()
+                    penLight.Dispose()
                 Case Records.RecordsLib.PluginApp.VisualStyles.Old
                     .Clear(MyConfig("View/Colors/LogBackground").GetColor)
-                    e.Graphics.DrawRectangle(New Pen(PluginApp.Colors.ControlDark), 0, 0, Me.Width - 1, Me.Height - 1)
+                    Using penOld As New Pen(PluginApp.Colors.ControlDark)
+                        e.Graphics.DrawRectangle(penOld, 0, 0, Me.Width - 1, Me.Height - 1)
+                    End Using
                 Case Records.RecordsLib.PluginApp.VisualStyles.Vista, Records.RecordsLib.PluginApp.VisualStyles.VistaDark
                     PluginApp.Utils.DrawVistaRectangele(e.Graphics, New Rectangle(0, 0, Me.Width, Me.Height), PluginUtils.DVRType.DVR_MESH2, PluginUtils.DVRBorder.All, MyConfig("View/Colors/LogBackground").GetColor.ToArgb)
             End Select
@@ -184,14 +188,16 @@ Public Class Log
             Dim idx As Integer = vscLog.Value
             If idx < 0 Then idx = 0
             ' Draw only rows that fit completely above the bottom border.
-            While idx < _Items.Count AndAlso Y <= Me.Height - Me.FontHeight - 2
+            While idx < _Items.Count AndAlso Y <= Me.Height - Me.FontHeight - 1
 
                 With _Items(idx)
                     Dim textColor As System.Drawing.Color
                     ' The selected row is highlighted only in LogMode.
                     If Me.LogMode And idx = _SelectedIndex Then
                         textColor = MyConfig("View/Colors/LogSelected").GetColor
-                        e.Graphics.FillRectangle(New SolidBrush(MyConfig("View/Colors/LogSelectedBackground").GetColor), 1, Y, Me.Width - 2, Me.FontHeight)
+                        Using selBrush As New SolidBrush(MyConfig("View/Colors/LogSelectedBackground").GetColor)
+                            e.Graphics.FillRectangle(selBrush, 1, Y, Me.Width - 2, Me.FontHeight)
+                        End Using
                     Else
                         textColor = .Color
                     End If
@@ -204,6 +210,9 @@ Public Class Log
                     Dim font As New Font(Me.Font, style)
 
                     e.Graphics.DrawString(.Value, font, brush, 1, Y, StringFormat.GenericTypographic)
+                    font.Dispose()
+                    pen.Dispose()
+                    brush.Dispose()
 
                     Y += Me.Font.Height
 
@@ -326,8 +335,8 @@ Public Class Log
     Private Function GetIndex(ByVal x As Integer, ByVal y As Integer) As Integer
         Dim index As Integer = vscLog.Value
         ' The row comes from the top row plus the pixel offset. With FontHeight 12, top row 5 and
-        ' y 30, the row is 5 + 31 \ 12 = 7.
-        index += (y + 1) \ Me.FontHeight
+        ' y 30, the row is 5 + 29 \ 12 = 7.
+        index += (y - 1) \ Me.FontHeight
         If index < 0 Then index = 0
         If index >= _Items.Count Then Return -1
         With _Items(index)
@@ -339,6 +348,10 @@ Public Class Log
             Dim font As New Font(Me.Font, style)
             Dim g As Graphics = Me.CreateGraphics
             Dim size As SizeF = g.MeasureString(.Value, font, New Point(0, 0), StringFormat.GenericTypographic)
+            g.Dispose()
+            font.Dispose()
+            pen.Dispose()
+            brush.Dispose()
             If x < size.Width + 1 Then Return index
         End With
         Return -1
