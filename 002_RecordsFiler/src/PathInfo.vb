@@ -75,13 +75,17 @@ Public Class PathInfo
                     e.Graphics.DrawLine(penDark, 0, 0, 0, Me.Height - 2)       '左縦線
                     e.Graphics.DrawLine(penLight, 0, Me.Height - 2, Me.Width - 1, Me.Height - 2)       '下横線
                     e.Graphics.DrawLine(penLight, Me.Width - 1, 0, Me.Width - 1, Me.Height - 2)       '右縦線
+                    penDark.Dispose()
+                    penLight.Dispose()
 
                     textColor = Color.Black
 
                 Case Records.RecordsLib.PluginApp.VisualStyles.Old
                     textColor = Color.Black
                     .Clear(PluginApp.Colors.Control)
-                    e.Graphics.DrawRectangle(New Pen(PluginApp.Colors.ControlDark), 0, 0, Me.Width - 1, Me.Height - 1)
+                    Using penBorder As New Pen(PluginApp.Colors.ControlDark)
+                        e.Graphics.DrawRectangle(penBorder, 0, 0, Me.Width - 1, Me.Height - 1)
+                    End Using
 
                 Case Records.RecordsLib.PluginApp.VisualStyles.Vista
                     textColor = Color.White
@@ -113,18 +117,20 @@ Public Class PathInfo
             Dim rect As New Rectangle(X, Y, 76, Me.FontHeight)
 
             ' At 200 pixels or less only the path is drawn, and it gets Width - 8 pixels.
+            Dim textBrush As New SolidBrush(textColor)
             If Me.Width > 200 Then
                 rect.X = rect.X - 80
-                .DrawString(GetSizeText(_SelectedSize), Me.Font, New SolidBrush(textColor), rect, strfmtRight)
+                .DrawString(GetSizeText(_SelectedSize), Me.Font, textBrush, rect, strfmtRight)
 
                 rect.X = rect.X - 80
-                .DrawString(String.Format("{0} Files", _SelectedCount), Me.Font, New SolidBrush(textColor), rect, strfmtRight)
+                .DrawString(String.Format("{0} Files", _SelectedCount), Me.Font, textBrush, rect, strfmtRight)
             End If
 
             X = rect.X
             rect.X = 4
             rect.Width = X - 8
-            .DrawString(_Path, Me.Font, New SolidBrush(textColor), rect, strfmt)
+            .DrawString(_Path, Me.Font, textBrush, rect, strfmt)
+            textBrush.Dispose()
         End With
     End Sub
 
