@@ -273,10 +273,11 @@ Public Class FilerScriptCopy
                                     If _ret = FilerThreadReturns.Cancel Then Exit Do
                                 Else
                                     If _Move = False Then
-                                        If MyConfig("FileOperation/CopyAttribute").Value = True Then MyVFS.SetAttribute(dstitem, i2.Attribute)
+                                        Dim dstsub As String = AddSep(OppositePath) & i2.FullName.Substring(ChompSep(item.DirectoryName).Length + 1)
+                                        If MyConfig("FileOperation/CopyAttribute").Value = True Then MyVFS.SetAttribute(dstsub, i2.Attribute)
                                         If MyConfig("FileOperation/CopyDate").Value = True Then
-                                            MyVFS.SetLastWriteTime(dstitem, i2.LastWriteTime)
-                                            MyVFS.SetCreateTime(dstitem, i2.CreateTime)
+                                            MyVFS.SetLastWriteTime(dstsub, i2.LastWriteTime)
+                                            MyVFS.SetCreateTime(dstsub, i2.CreateTime)
                                         End If
                                     Else
                                         If LogSuccess Then Log.Print(GetMessage("DeleteDirectory", i2.FileName).Text)
@@ -375,8 +376,9 @@ Public Class FilerScriptCopy
                 Dim newName As String = ""
                 If dstfi IsNot Nothing Then
                     Dim tmpco As CopyOption = CopyOption.None
-                    ' Once the dialog is confirmed with All, its choice is kept in _co and
-                    ' used for every later conflict in this run without asking again.
+                    ' Once the dialog is confirmed with All, its choice (other than Rename,
+                    ' which needs a name per file) is kept in _co and used for every later
+                    ' conflict in this run without asking again.
                     If Me._co = CopyOption.None Then
                         Dim form As New frmCopyOption
                         form.Item = DirectCast(srcitem.Clone(), FileItem)
@@ -384,13 +386,14 @@ Public Class FilerScriptCopy
                         ' directory walk and the outer item loop.
                         If PluginApp.DialogManager.AddShowDialog(form) = DialogResult.Cancel Then
                             _ret = FilerThreadReturns.Cancel
+                            form.Dispose()
                             Exit Sub
                         End If
                         tmpco = form.CopyOption
                         ' The dialog works on a clone, so srcitem keeps its name. newName
                         ' holds whatever name the user entered.
                         newName = form.Item.FileName
-                        If form.All = True Then Me._co = tmpco
+                        If form.All = True AndAlso tmpco <> CopyOption.Rename Then Me._co = tmpco
                         form.Dispose()
                     Else
                         tmpco = Me._co
@@ -431,6 +434,7 @@ Public Class FilerScriptCopy
                     If srcitem.FullName = dstitem Then
                         If LogError Then Log.Error(GetMessage(IIf(Me._Move, "SameMovePathError", "SameCopyPathError"), srcitem.FileName).Text)
                         _ret = FilerThreadReturns.Warning
+                        _errct = _errct + 1
                     Else
                         If LogSuccess Then Log.Print(GetMessage(IIf(Me._Move, "Move", "Copy"), srcitem.FileName).Text)
                         If Me._Move = False Then
@@ -438,9 +442,8 @@ Public Class FilerScriptCopy
                         Else
                             MyVFS.Move(srcitem.FullName, dstitem)
                         End If
+                        _copyct = _copyct + 1
                     End If
-
-                    _copyct = _copyct + 1
                 Else
                     If LogSkip Then Log.Warning(GetMessage("Skip", srcitem.FileName).Text)
                     _skipct = _skipct + 1

@@ -112,6 +112,23 @@ Public Class FileOperationTests
     End Sub
 
     <Fact>
+    Public Sub CopyGivesEachCopiedFolderTheDateOfItsSource()
+        Make(_Src, "top/sub/c.txt")
+        Directory.SetLastWriteTime(Path.Combine(_Src, "top/sub"), New Date(2020, 1, 2))
+        Directory.SetLastWriteTime(Path.Combine(_Src, "top"), New Date(2021, 3, 4))
+        Dim copyDate As Config = PluginApp.Plugins.FindPlugin("Filer").Config("FileOperation/CopyDate")
+        copyDate.Value = True
+        Try
+            App.Command("SelectMask(""TOP"")")
+            RunTask("Copy", Yes)
+        Finally
+            copyDate.Value = False
+        End Try
+        Assert.Equal(New Date(2020, 1, 2), Directory.GetLastWriteTime(Path.Combine(_Dst, "top/sub")))
+        Assert.Equal(New Date(2021, 3, 4), Directory.GetLastWriteTime(Path.Combine(_Dst, "top")))
+    End Sub
+
+    <Fact>
     Public Sub CopyConflictRulesNewestForAllRenameAndSkip()
         Make(_Dst, "new.txt", "old.txt", "r.txt", "s.txt")
         Make(_Src, "new.txt", "old.txt", "r.txt", "s.txt")
