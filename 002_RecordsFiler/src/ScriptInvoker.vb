@@ -106,6 +106,12 @@ Public Class ScriptInvoker
                         returns(i) = CLng(params(i))
                     Case "Boolean"
                         returns(i) = CBool(params(i))
+                    Case "Double"
+                        returns(i) = CDbl(params(i))
+                    Case "Single"
+                        returns(i) = CSng(params(i))
+                    Case "Decimal"
+                        returns(i) = CDec(params(i))
                     Case Else
                         If IsNumeric(params(i)) Then
                             returns(i) = CInt(params(i))
