@@ -194,6 +194,11 @@ Public Class frmCompress
 	  Exit Sub
 	End If
 
+    grpFormat.Enabled = True
+    grpOption.Enabled = True
+    txtFileName.Enabled = True
+    btnOK.Enabled = True
+
     ' ValueMember and DisplayMember are set before DataSource so the binding uses them.
     cboOptionTypes.ValueMember = "Value"
     cboOptionTypes.DisplayMember = "Text"
