@@ -70,7 +70,7 @@ Public Class frmCopyOption
     Private Sub frmCopyOption_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' Focus() returns False when the text box cannot take focus, as when it is disabled
         ' because Rename is not chosen, so only then does Shift tick "apply to all".
-        If (e.Shift = True) And (Me.txtNewFileName.Focus = False) Then
+        If (e.Shift = True) AndAlso (Me.txtNewFileName.Focus = False) Then
             Me.chkAll.Checked = True
             _Shift = True
             e.Handled = True
@@ -78,7 +78,7 @@ Public Class frmCopyOption
     End Sub
 
     Private Sub frmCopyOption_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        If (_Shift) And (Me.txtNewFileName.Focus = False) Then
+        If (_Shift) AndAlso (Me.txtNewFileName.Focus = False) Then
             ' e.Shift tells whether Shift is still down, so the box stays ticked only while Shift
             ' is held.
             Me.chkAll.Checked = e.Shift
