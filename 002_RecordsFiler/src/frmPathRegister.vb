@@ -41,7 +41,7 @@ Public Class frmPathRegister
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' An empty name keeps the dialog open, and nothing is stored.
-        If txtShortcutName.Text.Length = 0 Then
+        If txtShortcutName.Text.Trim.Length = 0 Then
             RecordsLib.PluginMessage.Show(GetMessage("EmptyRegisterName"), RecordsLib.MessageStyle.Warning, "", Nothing)
             Exit Sub
         End If
