@@ -398,9 +398,9 @@ Partial Public Class UnZip
     Protected Overrides ReadOnly Property CommandPasswordOption() As String
         Get
             ' The 7-Zip -p switch takes the password attached with no space. The value is
-            ' concatenated here as is, with no quoting, so spaces in it change how the command
-            ' line splits.
-            Return "-p" & Me.Password
+            ' wrapped in quotes, with embedded quotes doubled, so spaces in it stay within the
+            ' one argument.
+            Return "-p""" & Me.Password.Replace("""", """""") & """"
         End Get
     End Property
 
@@ -703,8 +703,8 @@ Partial Public Class SevenZip
 
     Protected Overrides ReadOnly Property CommandPasswordOption() As String
         Get
-            ' The password is attached directly to -p with no space and no quoting.
-            Return "-p" & Me.Password
+            ' The password is attached directly to -p with no space, wrapped in quotes.
+            Return "-p""" & Me.Password.Replace("""", """""") & """"
         End Get
     End Property
 
