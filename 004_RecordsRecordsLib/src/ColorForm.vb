@@ -87,6 +87,8 @@ Public Class ColorForm
         Me.txtH.Text = _H
         Me.txtS.Text = _S
         Me.txtV.Text = _V
+        Dim s As String = System.Convert.ToString(newColor.ToArgb() Or &HFF000000, 16)
+        Me.txtRGB.Text = s.Substring(2)
         _UpdateMode = False
 
         _Color = newColor
@@ -228,7 +230,9 @@ Public Class ColorForm
         Dim g As Graphics = e.Graphics
         Dim i As Integer
         For i = 0 To 255
-            g.DrawLine(New Pen(Color.FromArgb(i, _G, _B)), i, 0, i, 23)
+            Using p As New Pen(Color.FromArgb(i, _G, _B))
+                g.DrawLine(p, i, 0, i, 23)
+            End Using
         Next
         g.DrawLine(System.Drawing.Pens.Black, _R, 0, _R, 23)
     End Sub
@@ -240,7 +244,9 @@ Public Class ColorForm
         Dim g As Graphics = e.Graphics
         Dim i As Integer
         For i = 0 To 255
-            g.DrawLine(New Pen(Color.FromArgb(_R, i, _B)), i, 0, i, 23)
+            Using p As New Pen(Color.FromArgb(_R, i, _B))
+                g.DrawLine(p, i, 0, i, 23)
+            End Using
         Next
         g.DrawLine(System.Drawing.Pens.Black, _G, 0, _G, 23)
     End Sub
@@ -251,7 +257,9 @@ Public Class ColorForm
         Dim g As Graphics = e.Graphics
         Dim i As Integer
         For i = 0 To 255
-            g.DrawLine(New Pen(Color.FromArgb(_R, _G, i)), i, 0, i, 23)
+            Using p As New Pen(Color.FromArgb(_R, _G, i))
+                g.DrawLine(p, i, 0, i, 23)
+            End Using
         Next
         g.DrawLine(System.Drawing.Pens.Black, _B, 0, _B, 23)
     End Sub
@@ -261,7 +269,9 @@ Public Class ColorForm
         For i = 0 To 255
             ' Drawn at full saturation and value so the bar shows every hue whatever the current S
             ' and V.
-            g.DrawLine(New Pen(HSVtoRGB(CInt(Me.GetX2(i, 255, 359)), 1, 1)), i, 0, i, 23)
+            Using p As New Pen(HSVtoRGB(CInt(Me.GetX2(i, 255, 359)), 1, 1))
+                g.DrawLine(p, i, 0, i, 23)
+            End Using
         Next
         Dim x As Integer
         x = CInt(Fix(Me.GetX2(_H, 359, 255)))
@@ -273,7 +283,9 @@ Public Class ColorForm
         For i = 0 To 255
             ' GetX2(i, 255, 1) runs saturation from 0 to 1 across the bar, at the current hue and
             ' value.
-            g.DrawLine(New Pen(HSVtoRGB(_H, Me.GetX2(i, 255, 1), _V / 100)), i, 0, i, 23)
+            Using p As New Pen(HSVtoRGB(_H, Me.GetX2(i, 255, 1), _V / 100))
+                g.DrawLine(p, i, 0, i, 23)
+            End Using
         Next
         Dim x As Integer
         x = CInt(Fix(Me.GetX2(_S, 100, 255)))
@@ -283,7 +295,9 @@ Public Class ColorForm
         Dim g As Graphics = e.Graphics
         Dim i As Integer
         For i = 0 To 255
-            g.DrawLine(New Pen(HSVtoRGB(_H, _S / 100, Me.GetX2(i, 255, 1))), i, 0, i, 23)
+            Using p As New Pen(HSVtoRGB(_H, _S / 100, Me.GetX2(i, 255, 1)))
+                g.DrawLine(p, i, 0, i, 23)
+            End Using
         Next
         Dim x As Integer
         x = CInt(Fix(Me.GetX2(_V, 100, 255)))
@@ -516,6 +530,7 @@ Public Class ColorForm
         g.Clear(Color.FromName(text))
 
         g.DrawRectangle(Pens.Black, 0, 0, 15, 15)
+        g.Dispose()
 
         ' The colour name serves as both the image key and the item's ImageKey, linking each row
         ' to its swatch in the shared imgColor list.
