@@ -12,7 +12,7 @@ Partial Public MustInherit Class CommonArchive
     ''' it.
     ''' </summary>
     Public _Handle As IntPtr
-    Public _Password As String = ""
+    Public _Password As String
 #End Region
 
 #Region "Abstracts"
@@ -118,6 +118,7 @@ Partial Public MustInherit Class CommonArchive
         If Not IO.File.Exists(Me.Path) Then Return Nothing
 
         Call Open(Me.Path)
+        Try
 
         '一覧を作成する
         f = FindFirst()
@@ -153,10 +154,10 @@ Partial Public MustInherit Class CommonArchive
                             ' An empty path is the archive root, so no parent prefix is added.
                             If path = "" Then
                                 .VirtualPath = .FileName
-                                .TempPath = TempPath
+                                .TempPath = Common.AddSep(TempPath) & .VirtualPath
                             Else
                                 .VirtualPath = path & PathValidator.Separator & .FileName
-                                .TempPath = TempPath & PathValidator.Separator & .FileName
+                                .TempPath = Common.AddSep(TempPath) & .VirtualPath
                             End If
                         End With
 
@@ -180,7 +181,9 @@ Partial Public MustInherit Class CommonArchive
             f = FindNext()
         Loop
 
-        Call Close()
+        Finally
+            Call Close()
+        End Try
 
         If files.Count > 0 Or ifexists Then
             Return files
@@ -316,6 +319,7 @@ Partial Public MustInherit Class CommonArchive
         fulltmp = Common.AddSep(srcpath.DirectoryName) & IO.Path.GetRandomFileName()
         tmp = fulltmp
         dst = Common.AddSep(srcpath.DirectoryName) & newname
+        If Not IsInTempPath(Common.AddSep(PluginApp.VFS.GetDirectoryName(path)) & newname) Then Return VirtualDirectoryResult.Failure
         ' Case-insensitive comparison, so a rename that only changes letter case does not delete
         ' the file it is about to move.
         If src.ToUpper <> dst.ToUpper Then PluginApp.VFS.DeleteAll(dst)
@@ -582,7 +586,7 @@ Partial Public MustInherit Class CommonArchive
                         Case "OUTPUTPATH"
                             l.Add(outputpath)
                         Case "PASSWORD"
-                            If Password.Length > 0 Then b = CommandPasswordOption Else b = ""
+                            If Not String.IsNullOrEmpty(Password) Then b = CommandPasswordOption Else b = ""
                     End Select
                 End If
 
