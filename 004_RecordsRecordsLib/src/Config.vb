@@ -486,7 +486,7 @@ Public Class Config
         If _Type <> ConfigTypes.Category Then
             Throw New Exception("このNodeはすでに定義済みです。子Nodeは追加出来ません。")
         End If
-        If _List = False AndAlso Me.SelectSingleNode(Me.Name) IsNot Nothing Then
+        If _List = False AndAlso Me.SelectSingleNode(config.Name) IsNot Nothing Then
             Throw New Exception(String.Format("すでに同一の名前が存在します:{0}", config.Name))
         End If
 
@@ -682,6 +682,9 @@ Public Class Config
                 _Value = .Value
             Else
                 _Value = CType(.Value, ConfigCollenction).Clone
+                For Each clonedChild As Config In CType(_Value, ConfigCollenction)
+                    clonedChild.Parent = Me
+                Next
             End If
             _Label = .Label
             _Description = .Description
@@ -861,7 +864,7 @@ Public Class Config
         Else
             ' ToArgb of opaque red formats as "ffff0000"; dropping the first two digits stores
             ' "#ff0000", so alpha is not kept and GetColor reads it back as opaque.
-            Dim xx As String = String.Format("{0:x}", color.ToArgb)
+            Dim xx As String = String.Format("{0:x8}", color.ToArgb)
             Value = "#" & xx.Substring(2)
         End If
     End Sub
@@ -870,7 +873,7 @@ Public Class Config
         Dim value As String = ""
 
         ' Writes the same comma format GetFont reads.
-        value = font.Name & "," & font.SizeInPoints.ToString
+        value = font.Name & "," & font.SizeInPoints.ToString(System.Globalization.CultureInfo.InvariantCulture)
         If font.Italic Then
             value &= ",Italic"
         End If
@@ -972,11 +975,16 @@ Public Class ConfigItemCollection
         Implements IComparer(Of ConfigItem)
 
         Public Function Compare(ByVal x As ConfigItem, ByVal y As ConfigItem) As Integer Implements System.Collections.Generic.IComparer(Of ConfigItem).Compare
-            ' Orders by Text when x has one, otherwise by Value.
-            If x.Text <> "" Then
-                Return String.Compare(x.Text, y.Text)
+            ' Orders by each item's Text, or by its Value when it has no Text.
+            Dim xs As String = x.Text
+            If xs = "" Then
+                xs = x.Value
             End If
-            Return String.Compare(x.Value, y.Value)
+            Dim ys As String = y.Text
+            If ys = "" Then
+                ys = y.Value
+            End If
+            Return String.Compare(xs, ys)
         End Function
     End Class
 End Class
