@@ -43,8 +43,11 @@ Public Class DialogManager
             ' The lock is held while the dialog is open, so waiting threads cannot check
             ' _CloseItems until it closes. The form is added there only after ShowDialog returns.
             SyncLock _Lock
-                form = _Items(0)
-                _Items.Remove(form)
+                SyncLock _Items
+                    If _Items.Count = 0 Then Return
+                    form = _Items(0)
+                    _Items.Remove(form)
+                End SyncLock
                 form.ShowDialog(PluginApp.Form)
                 _CloseItems.Add(form)
             End SyncLock
@@ -57,7 +60,9 @@ Public Class DialogManager
     ''' <param name="form">Formのインスタンス</param>
     ''' <returns>DialogResult</returns>
     Public Function AddShowDialog(ByVal form As Form) As DialogResult
-        Items.Add(form)
+        SyncLock _Items
+            _Items.Add(form)
+        End SyncLock
         ' Blocks until this form has been shown and closed by a ShowDialog call. If the only
         ' thread calling ShowDialog is the one waiting here, it waits forever.
         Return WaitForClose(form)
@@ -82,9 +87,9 @@ Public Class DialogManager
                     _CloseItems.Remove(fom2)
                     Return fom2.DialogResult
                 End If
-                ' Polls every 100 ms with no timeout.
-                System.Threading.Thread.Sleep(100)
             End SyncLock
+            ' Polls every 100 ms with no timeout.
+            System.Threading.Thread.Sleep(100)
         Loop
     End Function
 End Class
