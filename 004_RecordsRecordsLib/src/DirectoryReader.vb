@@ -130,9 +130,8 @@ Public Class DirectoryReader
         _SortType = sorttype
         _SortReverse = sortreverse
         _ReaderInfos = New List(Of ReaderInfo)
-        ' The top level gets the sort type but not the reverse flag; only subfolders use
-        ' _SortReverse.
-        _ReaderInfos.Add(New ReaderInfo(path, mask, _SortType, False))
+        ' The top level gets the sort type and the reverse flag, as subfolders do.
+        _ReaderInfos.Add(New ReaderInfo(path, mask, _SortType, _SortReverse))
     End Sub
 
     Public Sub New(ByVal items As FileItemCollection, _
