@@ -88,16 +88,16 @@ Public Class ExifItemCollection
             Case 6
                 ReDim newItem.Value(p.Len - 1)
                 Do While i < newItem.Value.Length
-                    Dim sbyteValue As SByte = CType(p.Value(i), SByte)
+                    Dim sbyteValue As SByte = CType(CInt(p.Value(i)) - If(p.Value(i) > 127, 256, 0), SByte)
                     newItem.Value(i) = sbyteValue
                     i += 1
                 Loop
             Case 8
                 ReDim newItem.Value(p.Len / 2 - 1)
                 Do While i < newItem.Value.Length
-                    Dim shortValue As UInt16 = CType(CType(p.Value(i + 1), Int16) << 8 Or p.Value(i), UInt16)
+                    Dim shortValue As Int16 = CType((CType(p.Value(i * 2 + 1), Int32) << 8 Or p.Value(i * 2)) - If(p.Value(i * 2 + 1) > 127, 65536, 0), Int16)
                     newItem.Value(i) = shortValue
-                    i += 2
+                    i += 1
                 Loop
             Case 9
                 ReDim newItem.Value(p.Len / 4 - 1)
@@ -196,7 +196,7 @@ Public Class ExifItemCollection
             Case 33434
                 newItem.TagName = "ExposureTime"
                 ' Value(0) is the quotient of the rational. Example: 1/250 is shown as 0.004秒.
-                newItem.Value(0) = String.Format("{0:0.0##}秒", newItem.Value(0))
+                newItem.Value(0) = String.Format("{0:0.0#####}秒", newItem.Value(0))
             Case 33437
                 newItem.TagName = "FNumber"
                 newItem.Value(0) = String.Format("F{0:0.0##}", newItem.Value(0))
@@ -238,8 +238,8 @@ Public Class ExifItemCollection
             Case 37377
                 newItem.TagName = "ShutterSpeedValue"
                 ' The APEX shutter value gives an exposure of 1/2^value seconds. Example: 7.97
-                ' gives 2^7.97 ≈ 250.7, which the Integer rounds to 251, shown as 1/251.
-                Dim doubledenominator As Integer = Math.Pow(2, newItem.Value(0))
+                ' gives 2^7.97 ≈ 250.7, which the format rounds to 251, shown as 1/251.
+                Dim doubledenominator As Double = Math.Pow(2, newItem.Value(0))
                 If doubledenominator > 1 Then
                     newItem.Value(0) = String.Format("1/{0:0}", doubledenominator)
                 Else
@@ -258,7 +258,7 @@ Public Class ExifItemCollection
                 newItem.Value(0) = String.Format("{0:0.0##}", CDbl(newItem.Value(0)))
             Case 37381
                 newItem.TagName = "MaxApertureValue"
-                newItem.Value(0) = String.Format("{0:0.0##}", Math.Sqrt(CDbl(newItem.Value(0)) * 2))
+                newItem.Value(0) = String.Format("{0:0.0##}", Math.Sqrt(Math.Pow(2, CDbl(newItem.Value(0)))))
             Case 37382
                 newItem.TagName = "SubjectDistance"
                 newItem.Value(0) = CStr(newItem.Value(0)) & "m"
