@@ -489,6 +489,8 @@ Public Class MessageForm
 
         Next
 
+        g.Dispose()
+
         ' アイコン名称判定
         If _IconEnabled Then
             ' The icon width plus a 4 px gap.
@@ -553,7 +555,7 @@ Public Class MessageForm
 
                         ' 入力欄の幅を縮小
                         With txtInput
-                            .Width -= btnReference.Width - 4
+                            .Width -= btnReference.Width + 4
                         End With
 
                         ' ファイル参照ボタンの表示と位置指定
