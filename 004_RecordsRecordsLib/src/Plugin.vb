@@ -172,14 +172,15 @@ Public MustInherit Class Plugin
     End Function
 
     Public Overridable Function ShowConfig() As DialogResult
-        Dim cf As New ConfigForm
-        cf.LoadConfig(_Config, _Template)
-        ' Any result other than OK is reported as Cancel.
-        If cf.ShowDialog() = DialogResult.OK Then
-            Return System.Windows.Forms.DialogResult.OK
-        Else
-            Return System.Windows.Forms.DialogResult.Cancel
-        End If
+        Using cf As New ConfigForm
+            cf.LoadConfig(_Config, _Template)
+            ' Any result other than OK is reported as Cancel.
+            If cf.ShowDialog() = DialogResult.OK Then
+                Return System.Windows.Forms.DialogResult.OK
+            Else
+                Return System.Windows.Forms.DialogResult.Cancel
+            End If
+        End Using
     End Function
 
     Public Overridable Function HasConfig() As Boolean
