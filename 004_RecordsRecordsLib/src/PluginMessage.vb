@@ -33,14 +33,15 @@ Public Class PluginMessage
 
         ' Each call builds a fresh MessageForm and reads Result only after FormShowDialog returns,
         ' so no state is shared between calls.
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = style
         frm.Message = message
         frm.Title = title
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         Return frm.Result
+        End Using
 
     End Function
 
@@ -66,7 +67,7 @@ Public Class PluginMessage
     ''' <exception cref="PluginCancelException">キャンセル</exception>
     Public Shared Function Input(ByVal message As String, Optional ByVal value As String = "", Optional ByVal title As String = "", Optional ByVal inputindex As Integer = -1, Optional ByVal form As Form = Nothing) As String
 
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = MessageStyle.InputBox
         frm.Message = message
         frm.Value = value
@@ -74,11 +75,12 @@ Public Class PluginMessage
         ' The index is passed through unchanged, and -1 is the default when the caller gives none.
         frm.InputIndex = inputindex
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         ' Any result other than OK yields an empty string, so the caller cannot tell a cancelled
         ' input from an empty entry.
         If frm.Result = MessageResult.OK Then Return frm.Value Else Return ""
+        End Using
 
     End Function
 
@@ -104,16 +106,17 @@ Public Class PluginMessage
     ''' <exception cref="PluginCancelException">キャンセル</exception>
     Public Shared Function InputWithFileReference(ByVal text As String, Optional ByVal value As String = "", Optional ByVal title As String = "", Optional ByVal form As Form = Nothing) As String
 
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = MessageStyle.InputBoxWithFileReference
         frm.Message = text
         frm.Value = value
         frm.Title = title
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         ' As with Input, a cancel and an empty path both come back as an empty string.
         If frm.Result = MessageResult.OK Then Return frm.Value Else Return ""
+        End Using
 
     End Function
 
@@ -145,7 +148,7 @@ Public Class PluginMessage
     ''' <exception cref="PluginCancelException">キャンセル</exception>
     Public Shared Function Search(ByVal text As String, ByVal click As MessageForm.AcceptButtonClick, Optional ByVal value As String = "", Optional ByVal title As String = "", Optional ByVal form As Form = Nothing) As String
 
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = MessageStyle.Search
         frm.Message = text
         frm.Value = value
@@ -155,9 +158,10 @@ Public Class PluginMessage
         frm.MethodInstance = click.Target
         frm.AcceptButtonClickMethod = click.Method
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         If frm.Result = MessageResult.OK Then Return frm.Value Else Return ""
+        End Using
 
     End Function
 
@@ -193,7 +197,7 @@ Public Class PluginMessage
     ''' <exception cref="PluginCancelException">キャンセル</exception>
     Public Shared Function IncrementalSearch(ByVal text As String, ByVal selectitem As MessageForm.SelectItem, ByVal textchange As MessageForm.TextChange, Optional ByVal title As String = "", Optional ByVal left As Integer = Integer.MinValue, Optional ByVal searchfromtop As Boolean = False, Optional ByVal form As Form = Nothing) As String
 
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = MessageStyle.IncrementalSearch
         frm.Message = text
         frm.Title = title
@@ -217,9 +221,10 @@ Public Class PluginMessage
             frm.StartPosition = FormStartPosition.CenterScreen
         End If
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         If frm.Result = MessageResult.OK Then Return frm.Value Else Return ""
+        End Using
 
     End Function
 
@@ -252,18 +257,19 @@ Public Class PluginMessage
     ''' <exception cref="PluginCancelException">キャンセル</exception>
     Public Shared Function Selector(ByVal text As String, ByVal header As String, ByVal items As List(Of ListViewItem), Optional ByVal title As String = "", Optional ByVal form As Form = Nothing) As ListViewItem
 
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = MessageStyle.Selector
         frm.Message = text
         frm.Title = title
         frm.Header = header
         frm.Items = items
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         ' Unlike the input dialogs, a non-OK result returns Nothing here, so callers must check
         ' for Nothing rather than an empty string.
         If frm.Result = MessageResult.OK Then Return frm.SelectedItem Else Return Nothing
+        End Using
 
     End Function
 
@@ -297,7 +303,7 @@ Public Class PluginMessage
     ''' <exception cref="PluginCancelException">キャンセル</exception>
     Public Shared Function InputSelector(ByVal text As String, ByVal header As String, ByVal items As List(Of ListViewItem), Optional ByVal value As String = "", Optional ByVal title As String = "", Optional ByVal form As Form = Nothing) As String
 
-        Dim frm As New MessageForm
+        Using frm As New MessageForm
         frm.Style = MessageStyle.InputSelector
         frm.Message = text
         frm.Title = title
@@ -305,11 +311,12 @@ Public Class PluginMessage
         frm.Items = items
         frm.Value = value
 
-        FormShowDialog(frm)
+        FormShowDialog(frm, form)
 
         ' The returned value is the text in the input box, not the selected ListViewItem, and it
         ' is empty when the dialog is not confirmed.
         If frm.Result = MessageResult.OK Then Return frm.Value Else Return ""
+        End Using
 
     End Function
 
@@ -381,6 +388,20 @@ Public Class PluginMessage
             '別スレッドの場合
             Return PluginApp.DialogManager.AddShowDialog(frm)
         End If
+
+    End Function
+
+    ''' <summary>
+    ''' メッセージフォームを表示(ShowDialog版・表示元指定)
+    ''' </summary>
+    ''' <param name="frm">MessageForm</param>
+    ''' <param name="owner">表示元のフォーム</param>
+    Private Shared Function FormShowDialog(ByVal frm As MessageForm, ByVal owner As Form) As DialogResult
+
+        If owner IsNot Nothing AndAlso Threading.Thread.CurrentThread Is PluginApp.Thread Then
+            Return frm.ShowDialog(owner)
+        End If
+        Return FormShowDialog(frm)
 
     End Function
 
