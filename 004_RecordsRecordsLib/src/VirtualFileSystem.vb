@@ -246,7 +246,7 @@ Public Class VirtualFileSystem
             ' A real folder is listed from disk. Otherwise the path is split into the archive file
             ' (VirtualDirectory) and the path inside it (VirtualPath).
             If Directory.Exists(pv.FullName) Then
-                fic = New RecordsLib.FileItemCollection(path, mask, parent)
+                fic = New RecordsLib.FileItemCollection(pv.FullName, mask, parent)
             Else
                 fic = GetVirtualFiles(pv.VirtualDirectory, pv.VirtualPath, mask, parent)
             End If
@@ -334,7 +334,8 @@ Public Class VirtualFileSystem
             Return True
         Else
             Dim fic As FileItemCollection
-            fic = GetVirtualFiles(pv.VirtualDirectory, pv.VirtualPath)
+            Dim tpv As New PathValidator(pv.DirectoryName)
+            fic = GetVirtualFiles(pv.VirtualDirectory, tpv.VirtualPath)
             If fic IsNot Nothing Then
                 For Each fii As FileItem In fic
                     If fii.FileName = pv.FileName Then
@@ -531,11 +532,11 @@ Public Class VirtualFileSystem
     ''' <param name="path">削除するパス</param>
     Public Sub Delete(ByVal path As String)
         Dim pvsrc As New PathValidator(GetFullPath(path))
-        If File.Exists(path) Then
-            File.Delete(path)
-        ElseIf Directory.Exists(path) Then
+        If File.Exists(pvsrc.FullName) Then
+            File.Delete(pvsrc.FullName)
+        ElseIf Directory.Exists(pvsrc.FullName) Then
             ' Not recursive: only an empty folder can be removed this way.
-            Directory.Delete(path)
+            Directory.Delete(pvsrc.FullName)
         Else
             Dim vd As RecordsLib.VirtualDirectory
             vd = GetVirtualDirectory(pvsrc.VirtualDirectory)
@@ -556,6 +557,7 @@ Public Class VirtualFileSystem
     ''' </remarks>
     Public Function Rename(ByVal path As String, ByVal newname As String) As String
         Dim pvsrc As New PathValidator(GetFullPath(path))
+        path = pvsrc.FullName
         Dim pvdst As String
         pvdst = Common.AddSep(pvsrc.DirectoryName) + newname
         ' Random name in the same folder, used only for renames that change letter case alone.
@@ -605,6 +607,7 @@ Public Class VirtualFileSystem
     ''' </remarks>
     Public Sub SetAttribute(ByVal path As String, ByVal attributes As FileItemAttribute)
         Dim pvsrc As New PathValidator(GetFullPath(path))
+        path = pvsrc.FullName
         If File.Exists(path) Or Directory.Exists(path) Then
             ' Start from Normal (0) and add each requested flag once. These four
             ' Microsoft.VisualBasic FileAttribute values match System.IO.FileAttributes, so
@@ -637,6 +640,7 @@ Public Class VirtualFileSystem
     ''' <remarks>仮想ディレクトリの場合、変更出来ません。</remarks>
     Public Sub SetCreateTime(ByVal path As String, ByVal newtime As Date)
         Dim pvsrc As New PathValidator(GetFullPath(path))
+        path = pvsrc.FullName
         If File.Exists(path) Then
             IO.File.SetCreationTime(path, newtime)
         ElseIf Directory.Exists(path) Then
@@ -654,6 +658,7 @@ Public Class VirtualFileSystem
     ''' <remarks>仮想ディレクトリの場合、変更出来ません。</remarks>
     Public Sub SetLastWriteTime(ByVal path As String, ByVal newtime As Date)
         Dim pvsrc As New PathValidator(GetFullPath(path))
+        path = pvsrc.FullName
         If File.Exists(path) Then
             IO.File.SetLastWriteTime(path, newtime)
         ElseIf Directory.Exists(path) Then
@@ -688,6 +693,7 @@ Public Class VirtualFileSystem
     ''' </summary>
     ''' <remarks>削除は削除出来ないものも強制的に行われます。</remarks>
     Public Sub DeleteAll(ByVal path As String)
+        path = GetFullPath(path)
         If File.Exists(path) Then
             ' Attributes are cleared first so that read-only, hidden or system files do not block
             ' File.Delete.
