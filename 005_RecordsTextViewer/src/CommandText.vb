@@ -179,8 +179,8 @@ Module CommandText
 	Public Function TextSearchNextStatus(ByVal Args As RecordsLib.Args) As Boolean
 
 		' The leading True has no effect. The command is enabled only once a search word has been
-		' set, and MySearchWord must not be Nothing here.
-		Return True And (0 < Common.MySearchWord.Length)
+		' set, and MySearchWord is Nothing until then.
+		Return True And (Common.MySearchWord IsNot Nothing AndAlso 0 < Common.MySearchWord.Length)
 
 	End Function
 
@@ -239,7 +239,7 @@ Module CommandText
 
 	Public Function TextSearchPreviousStatus(ByVal Args As RecordsLib.Args) As Boolean
 
-		Return True And (0 < Common.MySearchWord.Length)
+		Return True And (Common.MySearchWord IsNot Nothing AndAlso 0 < Common.MySearchWord.Length)
 
 	End Function
 #End Region
