@@ -68,8 +68,8 @@ Public Class TextViewer
     Private _CodePageUtils As CodePageUtils '文字コードユーティリティー
     Private _LineInfos As List(Of LineInfo) '行情報
     ''' <summary>
-    ''' Widest measured row in pixels. It drives the horizontal scroll range, and binary mode fixes
-    ''' it at 120.
+    ''' Widest measured row in pixels. It drives the horizontal scroll range in both text and
+    ''' binary mode.
     ''' </summary>
     Private _MaxWidth As Integer '1行の最大ピクセル
     ''' <summary>
@@ -514,6 +514,7 @@ Public Class TextViewer
                             mi = _EndIndex
                             ln = _StartIndex
                         End If
+                        If ln >= _Text.Length Then ln = _Text.Length - 1
                         MySearchWord = _Text.Substring(mi, ln - mi + 1)
                     End If
                     PluginMessage.Search( _
@@ -768,6 +769,7 @@ Public Class TextViewer
             End If
 
         End While
+        g.Dispose()
         Return sb.ToString
     End Function
 
@@ -779,8 +781,9 @@ Public Class TextViewer
         Dim mr As MemoryStream = _CodePageUtils.GetMemoryReader()
         Dim sb As New StringBuilder
         _Text = ""
-        ' Binary rows have a fixed layout, so the width is set rather than measured.
-        _MaxWidth = 120
+        Dim g As Graphics = picTextViewer.CreateGraphics()
+        ' Each binary row is measured, because the decoded text column varies in width.
+        _MaxWidth = 0
         _LineInfos = New List(Of LineInfo)
 
         Dim bufIndex As Integer = 0 'バッファーIndex
@@ -846,6 +849,8 @@ Public Class TextViewer
                 Dim str2 As String = "| " & sb2.ToString & " "
                 sb.Append(str2)
                 textIndex += str2.Length
+                Dim rowWidth As Integer = CInt(g.MeasureString(sb.ToString(startIndex, textIndex - startIndex), Me.Font, New Point(0, 0), _SFL).Width)
+                If _MaxWidth < rowWidth Then _MaxWidth = rowWidth
 
                 'テキスト行情報生成
                 Dim _lineInfo As New LineInfo
@@ -866,6 +871,7 @@ Public Class TextViewer
             End If
         End While                '次の16バイトを読み込む
 
+        g.Dispose()
         Return sb.ToString
     End Function
 
@@ -958,7 +964,9 @@ Public Class TextViewer
                 If _BinaryMode Then
                     Exit Do
                 Else
-                    g.DrawString("[EOF]", Me.Font, New SolidBrush(MyConfig("View/Colors/Symbol").GetColor), _LineLeft + lineCount + outColumn, lineTop, _SFL)
+                    Using eofBrush As New SolidBrush(MyConfig("View/Colors/Symbol").GetColor)
+                        g.DrawString("[EOF]", Me.Font, eofBrush, _LineLeft + lineCount + outColumn, lineTop, _SFL)
+                    End Using
                     Exit Do
                 End If
             End If
@@ -1057,6 +1065,7 @@ Public Class TextViewer
                         g.DrawLine(p, p_x, lineTop + 1, p_x, lineTop + Me.Font.Height - 2)
                         g.DrawLine(p, p_x + 4, lineTop + 1, p_x, lineTop + Me.Font.Height - 2)
                         g.DrawLine(p, p_x, lineTop + 1, p_x + 4, lineTop + 1)
+                        p.Dispose()
                 End Select
 
                 ' After the last row, tcolumn is set to the text length so the next pass ends the
@@ -1084,7 +1093,9 @@ Public Class TextViewer
                 ' The cursor line sits under the hit's row, and rows start at y 2. With height 12,
                 ' a hit 3 rows below the top gives (3 + 1) × 12 - 1 + 2 = 49.
                 lineTop = (tcolumn - LineValue + 1) * Me.Font.Height - 1 + 2
-                g.DrawLine(New Pen(MyConfig("View/Colors/Cursor").GetColor), _LineLeft, lineTop, picTextViewer.Width, lineTop)
+                Using cursorPen As New Pen(MyConfig("View/Colors/Cursor").GetColor)
+                    g.DrawLine(cursorPen, _LineLeft, lineTop, picTextViewer.Width, lineTop)
+                End Using
             End If
         End If
 
@@ -1131,7 +1142,9 @@ Public Class TextViewer
 
         If MyConfig("View/ViewLine").Value = True Then
             '行No入れ物描画
-            g.DrawLine(New Pen(MyConfig("View/Colors/Separator").GetColor), _LineLeft - 6, 0, _LineLeft - 6, picTextViewer.Height)
+            Using separatorPen As New Pen(MyConfig("View/Colors/Separator").GetColor)
+                g.DrawLine(separatorPen, _LineLeft - 6, 0, _LineLeft - 6, picTextViewer.Height)
+            End Using
 
             '行No出力
             If _BinaryMode = False Then
@@ -1167,6 +1180,7 @@ Public Class TextViewer
             End If
 
         End If
+        lb.Dispose()
 
     End Sub
 
@@ -1183,6 +1197,8 @@ Public Class TextViewer
             g.FillRectangle(out.BGBrush, New Rectangle(_LineLeft + last.X + outColumn, last.Y, CInt(size.Width), Me.Font.Height))
         End If
         g.DrawString(txt, Me.Font, last.TextBrush, _LineLeft + last.X + outColumn, last.Y, _SFL)
+        last.TextBrush.Dispose()
+        If last.BGBrush IsNot Nothing Then last.BGBrush.Dispose()
         Return CInt(size.Width)
     End Function
 
@@ -1331,7 +1347,10 @@ Public Class TextViewer
         ' removing the gutter.
         x = x + hscTextViewer.Value - _LineLeft
         '行算定
-        If _LineInfos.Count = 0 Then Return -1
+        If _LineInfos.Count = 0 Then
+            g.Dispose()
+            Return -1
+        End If
         line = vscTextViewer.Value + y \ Me.Font.Height
         If line >= _LineInfos.Count Then line = _LineInfos.Count - 1
         ' A point above the area maps to the start of the first row.
@@ -1365,11 +1384,13 @@ Public Class TextViewer
                 ' The prefix is measured after each character, and the first character whose
                 ' prefix passes x is the hit. This measures once per character of the row.
                 If g.MeasureString(sb.ToString(), Me.Font, New Point(0, 0), _SFL).Width > x Then
+                    g.Dispose()
                     Return .StartIndex + i
                 End If
             Next
             ' Past the end of the row this returns -1 when over is set, otherwise the row's last
             ' index.
+            g.Dispose()
             If over Then Return -1
 
             Return .EndIndex
