@@ -5,8 +5,8 @@ Imports Records.RecordsLib
 Imports Records.Filer
 
 ''' <summary>
-''' Find files, directory compare, mirroring and directory size (jobs F10 to F12), run as the
-''' Filer's key bindings run them.
+''' Find files, directory compare, mirroring and directory size, run as the Filer's key bindings
+''' run them.
 ''' </summary>
 Public Class FindCompareTests
     Private Shared ReadOnly Day As New Date(2020, 9, 13, 12, 0, 0)
