@@ -378,30 +378,17 @@ Public Class PluginMessage
     ''' メッセージフォームを表示(ShowDialog版)
     ''' </summary>
     ''' <param name="frm">MessageForm</param>
-    Private Shared Function FormShowDialog(ByVal frm As MessageForm) As DialogResult
+    ''' <param name="owner">表示元のフォーム(Nothingならメインフォーム)</param>
+    Private Shared Function FormShowDialog(ByVal frm As MessageForm, ByVal owner As Form) As DialogResult
 
         ' Modal dialogs requested from another thread are passed to PluginApp.DialogManager, and
         ' its result is returned unchanged.
         If Threading.Thread.CurrentThread Is PluginApp.Thread Then
-            Return frm.ShowDialog(PluginApp.Form)
+            Return frm.ShowDialog(If(owner, PluginApp.Form))
         Else
             '別スレッドの場合
             Return PluginApp.DialogManager.AddShowDialog(frm)
         End If
-
-    End Function
-
-    ''' <summary>
-    ''' メッセージフォームを表示(ShowDialog版・表示元指定)
-    ''' </summary>
-    ''' <param name="frm">MessageForm</param>
-    ''' <param name="owner">表示元のフォーム</param>
-    Private Shared Function FormShowDialog(ByVal frm As MessageForm, ByVal owner As Form) As DialogResult
-
-        If owner IsNot Nothing AndAlso Threading.Thread.CurrentThread Is PluginApp.Thread Then
-            Return frm.ShowDialog(owner)
-        End If
-        Return FormShowDialog(frm)
 
     End Function
 
