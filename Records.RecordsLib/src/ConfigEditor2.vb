@@ -345,6 +345,7 @@ Public Class ConfigEditor2
                 config.Load(dlgOpen.FileName, _Template(config.Path), False)
                 '作り直し
                 CreateTree()
+                trvCategory.SelectedNode = trvCategory.Nodes(0)
                 PluginMessage.Show("インポートが完了しました。", MessageStyle.OKOnly, "", Nothing)
             Catch ex As Exception
                 PluginMessage.Show("インポートに失敗しました。:" + ex.Message, MessageStyle.Error, "", Nothing)

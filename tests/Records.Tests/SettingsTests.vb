@@ -90,6 +90,28 @@ Public Class SettingsTests
         imported.Load(file, Records.Common.TemplateConfig(paths.Path), False)
         Assert.Equal(paths.Items.Count, imported.Items.Count)
         Assert.Equal("テスト", imported.Items(paths.Items.Count - 1)("Name").Value)
+
+        ' Imported from the category menu, the rebuilt tree keeps a node selected for the panel
+        ' and the menu.
+        Dim editor As ConfigEditor2 = Nothing
+        Dim selected As TreeNode = Nothing
+        App.Command("ConfigDialog", Sub(form)
+                                        If TypeOf form Is frmConfig Then
+                                            editor = CType(form, frmConfig).cfgEdit
+                                            editor.trvCategory.SelectedNode = editor.trvCategory.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) CType(n.Tag, Config).Name = "RegisteredPaths")
+                                            editor.mnuCategory_Import.PerformClick()
+                                            selected = editor.trvCategory.SelectedNode
+                                            CType(form, frmConfig).btnCancel.PerformClick()
+                                        ElseIf TypeOf form Is MessageForm Then
+                                            form.Close()
+                                        Else
+                                            ' Mono's open file dialog
+                                            Dim field As Func(Of String, Object) = Function(name) GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(editor.dlgOpen)
+                                            CType(field("fileNameComboBox"), ComboBox).Text = file
+                                            CType(field("openSaveButton"), Button).PerformClick()
+                                        End If
+                                    End Sub)
+        Assert.Same(editor.trvCategory, selected.TreeView)
     End Sub
 
     Private Class PluginWithoutSettings
