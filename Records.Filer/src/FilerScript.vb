@@ -4163,23 +4163,35 @@ Public Class FilerScript
   Public Sub Print(ByVal text As String)
     ' _DisableInput stops an <I> token in the logged text from opening the input dialog.
     _DisableInput = True
-    Log.Print(Macro(text))
-    _DisableInput = False
+    Try
+      Log.Print(Macro(text))
+    Finally
+      _DisableInput = False
+    End Try
   End Sub
   Public Sub Info(ByVal text As String)
     _DisableInput = True
-    Log.Info(Macro(text))
-    _DisableInput = False
+    Try
+      Log.Info(Macro(text))
+    Finally
+      _DisableInput = False
+    End Try
   End Sub
   Public Sub Warning(ByVal text As String)
     _DisableInput = True
-    Log.Warning(Macro(text))
-    _DisableInput = False
+    Try
+      Log.Warning(Macro(text))
+    Finally
+      _DisableInput = False
+    End Try
   End Sub
   Public Sub [Error](ByVal text As String)
     _DisableInput = True
-    Log.Error(Macro(text))
-    _DisableInput = False
+    Try
+      Log.Error(Macro(text))
+    Finally
+      _DisableInput = False
+    End Try
   End Sub
 #End Region
 

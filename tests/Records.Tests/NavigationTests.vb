@@ -489,6 +489,16 @@ Public Class LogTests
 
         App.Command("ClearLog")
         Assert.Equal(0, App.Run(Function() log.Items.Count))
+
+        ' A log command whose macro fails (nothing selected in an empty folder) still lets the
+        ' next command's <I> ask for its text.
+        FilerAccess.Open(FilerAccess.MakeFolder())
+        Assert.IsType(Of PluginException)(Record.Exception(Sub() App.Command("Print(""<M>"")")).InnerException)
+        App.Command("CommandDirect(""<I>"")", Sub(form)
+                                                 form.Controls.Find("txtInput", True)(0).Text = "Print(""asked"")"
+                                                 CType(form.Controls.Find("btn1", True)(0), Button).PerformClick()
+                                             End Sub)
+        Assert.Equal("asked", App.Run(Function() log.Items.Last.Value))
     End Sub
 End Class
 
