@@ -4690,8 +4690,11 @@ MacroBreak:
         ' A command without a method is passed whole to the script engine. ExecutingScript is
         ' True while it runs.
         _ExecutingScript = True
-        PluginApp.Script.Run(cmd.Command)
-        _ExecutingScript = False
+        Try
+          PluginApp.Script.Run(cmd.Command)
+        Finally
+          _ExecutingScript = False
+        End Try
 
         If Filer IsNot Nothing Then
           Filer.RefreshSelectedInfo()
@@ -4731,8 +4734,11 @@ MacroBreak:
 
       If conf.Value <> "" Then
         _ExecutingScript = True
-        PluginApp.Script.Run(CStr(conf.Value))
-        _ExecutingScript = False
+        Try
+          PluginApp.Script.Run(CStr(conf.Value))
+        Finally
+          _ExecutingScript = False
+        End Try
         If Filer IsNot Nothing Then
           Filer.Refresh()
         End If

@@ -65,7 +65,12 @@ Public Class ScriptTests
             "  var x = 1;" & vbCrLf &
             "  Filer.ChangeDirectory(nowhere);" & vbCrLf &
             "}" & vbCrLf
-        WithScript("JScript", source, {}, Sub() Assert.Contains("(Line:3)nowhere is not defined", ErrorOf("Broken")))
+        ' After the failure the Filer no longer counts a script as running, so Enter's
+        ' DownAfterOpen moves the cursor again.
+        WithScript("JScript", source, {}, Sub()
+                                              Assert.Contains("(Line:3)nowhere is not defined", ErrorOf("Broken"))
+                                              Assert.False(App.Run(Function() App.Script.ExecutingScript))
+                                          End Sub)
         WithScript("VBScript", Nothing, {}, Sub() Assert.Contains("VBScript を実行するスクリプトエンジンがありません。", ErrorOf("MyFunc")))
     End Sub
 End Class
